@@ -1,0 +1,106 @@
+' Stand-in for AutoCAD's editor (Autodesk.AutoCAD.EditorInput): the command line is the console,
+' and selection by filter runs over model space.
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+
+Namespace Autodesk.AutoCAD.DatabaseServices
+
+    Public Enum DxfCode
+        Start = 0
+        LayerName = 8
+    End Enum
+
+    Public Structure TypedValue
+        Public ReadOnly Property TypeCode As Short
+        Public ReadOnly Property Value As Object
+        Public Sub New(typeCode As Integer, value As Object)
+            Me.TypeCode = CShort(typeCode)
+            Me.Value = value
+        End Sub
+    End Structure
+
+End Namespace
+
+Namespace Autodesk.AutoCAD.EditorInput
+
+    Public Enum PromptStatus
+        None = 5000
+        OK = 5100
+        [Error] = -5001
+        Cancel = -5002
+    End Enum
+
+    Public Class SelectionFilter
+        Friend ReadOnly Values As TypedValue()
+        Public Sub New(values As TypedValue())
+            Me.Values = values
+        End Sub
+    End Class
+
+    Public Class SelectionSet
+        Private ReadOnly pIds As ObjectId()
+        Friend Sub New(ids As ObjectId())
+            pIds = ids
+        End Sub
+        Public ReadOnly Property Count As Integer
+            Get
+                Return pIds.Length
+            End Get
+        End Property
+        Public Function GetObjectIds() As ObjectId()
+            Return CType(pIds.Clone(), ObjectId())
+        End Function
+    End Class
+
+    Public Class PromptSelectionResult
+        Public ReadOnly Property Status As PromptStatus
+        Public ReadOnly Property Value As SelectionSet
+        Friend Sub New(status As PromptStatus, value As SelectionSet)
+            Me.Status = status
+            Me.Value = value
+        End Sub
+    End Class
+
+    Public Class Editor
+        Private ReadOnly pDoc As Document
+
+        Friend Sub New(doc As Document)
+            pDoc = doc
+        End Sub
+
+        Public Sub WriteMessage(message As String)
+            Console.Write(message)
+        End Sub
+
+        ''' <summary>
+        ''' The model space entities that match every group of the filter: DXF type names (code 0) and
+        ''' layer names (code 8), each a comma list of wildcards. Nothing found gives Error.
+        ''' </summary>
+        Public Function SelectAll(filter As SelectionFilter) As PromptSelectionResult
+            Dim db As Database = pDoc.Database
+            Dim ms As BlockTableRecord = CType(db.Find(CType(db.Find(db.BlockTableId), BlockTable)(BlockTableRecord.ModelSpace)), BlockTableRecord)
+            Dim found As New List(Of ObjectId)
+            For Each id As ObjectId In ms
+                Dim ent As Entity = TryCast(db.Find(id), Entity)
+                If ent Is Nothing Then Continue For
+                Dim ok As Boolean = True
+                For Each tv As TypedValue In If(filter?.Values, {})
+                    If tv.TypeCode = DxfCode.Start Then ok = ok AndAlso WildcardMatch(ent.DxfName, tv.Value.ToString)
+                    If tv.TypeCode = DxfCode.LayerName Then ok = ok AndAlso WildcardMatch(ent.Layer, tv.Value.ToString)
+                Next
+                If ok Then found.Add(id)
+            Next
+            If found.Count = 0 Then Return New PromptSelectionResult(PromptStatus.Error, Nothing)
+            Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(found.ToArray))
+        End Function
+
+        ''' <summary>AutoCAD's wildcard match, case-insensitive: '*', '?', '#' and comma lists.</summary>
+        Friend Shared Function WildcardMatch(value As String, patterns As String) As Boolean
+            For Each pattern As String In patterns.Split(","c)
+                If value.ToUpperInvariant Like pattern.Trim.ToUpperInvariant Then Return True
+            Next
+            Return False
+        End Function
+    End Class
+
+End Namespace
