@@ -8,6 +8,31 @@ Namespace CBox_BASEGlobalTools
 
     Public Module CBoxToolsCAD
 
+        ''' <summary>The layer's id; it is created first when missing.</summary>
+        Public Function createLayer(Tr As Transaction, Db As Database, LayerName As String, Optional Flag As Boolean = False) As ObjectId
+            Return createLayer(Tr, Db, LayerName, CShort(7), -1, 0.0, "", Flag, False, CShort(0))
+        End Function
+
+        ''' <summary>The layer's id; when missing it is created with the colour index given.</summary>
+        Public Function createLayer(Tr As Transaction, Db As Database, LayerName As String, ColorIndex As Short, IntArg As Integer,
+                                    DblArg As Double, StrArg As String, Flag1 As Boolean, Flag2 As Boolean, ShortArg As Short) As ObjectId
+            Dim lt As LayerTable = Tr.GetObject(Db.LayerTableId, OpenMode.ForRead)
+            If lt.Has(LayerName) Then Return lt(LayerName)
+            Dim ltr As New LayerTableRecord With {.Name = LayerName, .Color = Autodesk.AutoCAD.Colors.Color.FromColorIndex(Autodesk.AutoCAD.Colors.ColorMethod.ByAci, ColorIndex)}
+            Dim id As ObjectId = lt.Add(ltr)
+            Tr.AddNewlyCreatedDBObject(ltr, True)
+            Return id
+        End Function
+
+        ''' <summary>True when the value matches any entry of the list; entries may hold wildcards.</summary>
+        Public Function isStringPartOfList(Value As String, List As String(), Optional CaseSensitive As Boolean = False) As Boolean
+            For Each entry As String In List
+                If CaseSensitive AndAlso Value Like entry Then Return True
+                If Not CaseSensitive AndAlso Value.ToUpperInvariant Like entry.ToUpperInvariant Then Return True
+            Next
+            Return False
+        End Function
+
         Public NotInheritable Class CBoxConstants
             ''' <summary>The name of the Civil group, indexed by CBoxBase.LanguageCodeAsInt.</summary>
             Public Shared ReadOnly CBoxGroupName_CIVIL As New List(Of String) From {"Civil 3D", "Civil 3D"}

@@ -27,3 +27,16 @@ Namespace TORTERIO.TORTERIOTools
     End Class
 
 End Namespace
+
+Namespace TORTERIO.TORTERIOTools
+
+    Public Class TORTERIOString
+        ''' <summary>The PartNo-th part of the text, counted from 1; "" past the last part.</summary>
+        Public Shared Function TORTERIO_StringPart(Text As String, PartNo As Integer, Separator As String) As String
+            Dim parts As String() = Text.Split({Separator}, StringSplitOptions.None)
+            If PartNo < 1 OrElse PartNo > parts.Length Then Return ""
+            Return parts(PartNo - 1)
+        End Function
+    End Class
+
+End Namespace
