@@ -1,5 +1,6 @@
 ' Stand-in for AutoCAD's curves (Autodesk.AutoCAD.DatabaseServices): every curve here is a chain
 ' of straight segments through its vertices. Integer parameters are vertices, as on polylines.
+' Offsets are handed to NetTopologySuite.
 Imports Autodesk.AutoCAD.Geometry
 
 Namespace Autodesk.AutoCAD.DatabaseServices
@@ -23,7 +24,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         ''' <summary>The segments' points: the vertices, and the first one again when closed.</summary>
-        Private Function Chain() As List(Of Point3d)
+        Friend Function Chain() As List(Of Point3d)
             Dim pts As List(Of Point3d) = Vertices()
             If Closed AndAlso pts.Count > 1 Then pts.Add(pts(0))
             Return pts
@@ -107,6 +108,66 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return GetPointAtParameter(ClosestParameter(point, True))
         End Function
 
+        ''' <summary>The curve projected onto the plane along its normal: for the XY plane, Z set to 0.</summary>
+        Public Function GetOrthoProjectedCurve(plane As Plane) As Curve
+            Dim pts As New Point3dCollection
+            For Each p As Point3d In Vertices()
+                Dim v As Vector3d = plane.PointOnPlane.GetVectorTo(p)
+                pts.Add(p - plane.Normal.GetNormal * v.DotProduct(plane.Normal.GetNormal))
+            Next
+            Return New Polyline3d(Poly3dType.SimplePoly, pts, Closed)
+        End Function
+
+        ''' <summary>
+        ''' The 2D offset of a closed curve in XY, handed to NetTopologySuite's buffer with mitred corners.
+        ''' A positive distance offsets to the right of the direction of travel, a negative one to the left.
+        ''' </summary>
+        Public Function GetOffsetCurves(offsetDist As Double) As DBObjectCollection
+            Dim gf As New NetTopologySuite.Geometries.GeometryFactory
+            Dim coords As New List(Of NetTopologySuite.Geometries.Coordinate)
+            For Each p As Point3d In Chain()
+                Dim c As New NetTopologySuite.Geometries.Coordinate(p.X, p.Y)
+                If coords.Count = 0 OrElse Not coords.Last.Equals2D(c) Then coords.Add(c)
+            Next
+            If Not coords.Last.Equals2D(coords(0)) Then coords.Add(coords(0).Copy)
+            Dim ring As NetTopologySuite.Geometries.LinearRing = gf.CreateLinearRing(coords.ToArray)
+            Dim ccw As Boolean = NetTopologySuite.Algorithm.Orientation.IsCCW(ring.CoordinateSequence)
+            Dim params As New NetTopologySuite.Operation.Buffer.BufferParameters With {
+                .JoinStyle = NetTopologySuite.Operation.Buffer.JoinStyle.Mitre, .MitreLimit = 100}
+            Dim buffered As NetTopologySuite.Geometries.Geometry = gf.CreatePolygon(ring).Buffer(If(ccw, offsetDist, -offsetDist), params)
+            Dim result As New DBObjectCollection
+            For i As Integer = 0 To buffered.NumGeometries - 1
+                Dim shell As NetTopologySuite.Geometries.Coordinate() = CType(buffered.GetGeometryN(i), NetTopologySuite.Geometries.Polygon).Shell.Coordinates
+                Dim pts As New Point3dCollection
+                For j As Integer = 0 To shell.Length - 2
+                    pts.Add(New Point3d(shell(j).X, shell(j).Y, 0))
+                Next
+                If pts.Count > 2 Then result.Add(New Polyline3d(Poly3dType.SimplePoly, pts, True))
+            Next
+            Return result
+        End Function
+
+        ''' <summary>
+        ''' The crossings with another curve, seen along the plane's normal (apparent crossings in plan);
+        ''' each point lies on this curve.
+        ''' </summary>
+        Public Sub IntersectWith(entityPointer As Entity, intersectType As Intersect, projectPlane As Plane, points As Point3dCollection,
+                                 thisGraphicSystemMarker As IntPtr, otherGraphicSystemMarker As IntPtr)
+            Dim a As List(Of Point3d) = Chain(), b As List(Of Point3d) = CType(entityPointer, Curve).Chain()
+            For i As Integer = 0 To a.Count - 2
+                For j As Integer = 0 To b.Count - 2
+                    Dim r As Vector3d = a(i).GetVectorTo(a(i + 1)), s As Vector3d = b(j).GetVectorTo(b(j + 1))
+                    Dim den As Double = r.X * s.Y - r.Y * s.X
+                    If Math.Abs(den) < 0.000000000001 Then Continue For
+                    Dim q As Vector3d = a(i).GetVectorTo(b(j))
+                    Dim t As Double = (q.X * s.Y - q.Y * s.X) / den, u As Double = (q.X * r.Y - q.Y * r.X) / den
+                    If t < -0.000000001 OrElse t > 1.000000001 OrElse u < -0.000000001 OrElse u > 1.000000001 Then Continue For
+                    Dim p As Point3d = a(i) + r * t
+                    If Not points.Contains(p) Then points.Add(p)
+                Next
+            Next
+        End Sub
+
         ''' <summary>The parameter nearest to the point, in space or in plan only.</summary>
         Private Function ClosestParameter(point As Point3d, planOnly As Boolean) As Double
             Dim pts As List(Of Point3d) = Chain()
@@ -130,6 +191,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return best
         End Function
     End Class
+
+    Public Enum Intersect
+        OnBothOperands = 0
+        ExtendThis = 1
+        ExtendArgument = 2
+        ExtendBoth = 3
+    End Enum
 
     Public Class Line
         Inherits Curve
