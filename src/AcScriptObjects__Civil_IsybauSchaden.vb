@@ -224,7 +224,7 @@ Public Class AcScriptObjects__Civil_IsybauSchaden
         Return bOK
     End Function
 
-    Private Function readFile() As Boolean
+    Friend Function readFile() As Boolean
         Dim mreader As TextReader
         mreader = New StreamReader(pFileName)
 
