@@ -23,7 +23,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
 
         ''' <summary>The segments' points: the vertices, and the first one again when closed.</summary>
-        Private Function Chain() As List(Of Point3d)
+        Friend Function Chain() As List(Of Point3d)
             Dim pts As List(Of Point3d) = Vertices()
             If Closed AndAlso pts.Count > 1 Then pts.Add(pts(0))
             Return pts

@@ -112,14 +112,17 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public ReadOnly Property BlockTableId As ObjectId
         Public ReadOnly Property LayerTableId As ObjectId
         Public Property Clayer As ObjectId
+        ''' <summary>The Civil 3D view of this drawing.</summary>
+        Friend ReadOnly Property Civil As Autodesk.Civil.ApplicationServices.CivilDocument
 
-        ''' <summary>A new drawing with its standard tables: layer "0" and model space.</summary>
+        ''' <summary>A new drawing with its standard tables: layer "0", model space and the Civil 3D styles.</summary>
         Public Sub New(buildDefaultDrawing As Boolean, noDocument As Boolean)
             TransactionManager = New TransactionManager(Me)
             BlockTableId = AddObject(New BlockTable, ObjectId.Null)
             LayerTableId = AddObject(New LayerTable, ObjectId.Null)
             Clayer = AddObject(New LayerTableRecord With {.Name = "0"}, LayerTableId)
             AddObject(New BlockTableRecord With {.Name = BlockTableRecord.ModelSpace}, BlockTableId)
+            Civil = New Autodesk.Civil.ApplicationServices.CivilDocument(Me)
         End Sub
 
         ''' <summary>Makes the object resident; the running transaction removes it again on rollback.</summary>
