@@ -165,14 +165,12 @@ Imports System.IO
 
         If Result = True Then
             Dim TmpDb As Database = AcadDoc.Database
-            Using DocLock As DocumentLock = Nothing,
-                        TrAct As Transaction = Nothing
+            Using DocLock As DocumentLock = AcadDoc.LockDocument,
+                        TrAct As Transaction = AcadDoc.Database.TransactionManager.StartTransaction
                 Dim Edi As Editor = AcadDoc.Editor
 
                 Try
                     ' Writing to the drawing from outside a command needs the document lock.
-                    DocLock = AcadDoc.LockDocument
-                    TrAct = AcadDoc.Database.TransactionManager.StartTransaction
 
                     Dim MS As BlockTableRecord = TORTERIOAcTools.getModelSpace(TrAct, TmpDb, OpenMode.ForWrite)
                     Dim BlockId As ObjectId = ObjectId.Null

@@ -198,7 +198,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtKontaminationTabellenBlock
     ''' Returns False on a missing file, a missing block definition or any exception. An empty
     ''' sample list only shows a message and keeps True.
     ''' </summary>
-    Private Function layerContamination(ByRef AcadDoc As Document) As Boolean
+    Friend Function layerContamination(ByRef AcadDoc As Document) As Boolean
         Dim bReturn As Boolean = True
 
         'Check if the selected file exists
@@ -417,7 +417,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtKontaminationTabellenBlock
                 idReturn = BlockRefNew.ObjectId
 
                 '   Write attributes:
-                Dim atts_n As AttributeCollection = BlockRefNew.AttributeCollection
+                Dim atts_n As Autodesk.AutoCAD.DatabaseServices.AttributeCollection = BlockRefNew.AttributeCollection
                 ' Keys are attribute tags, so the block definition must carry S01 to S04.
                 For Each attr In Attributes
                     TORTERIOAcTools.BlockRefSetAttValue(TrAct, atts_n, attr.Key, attr.Value.ToString, False, False)

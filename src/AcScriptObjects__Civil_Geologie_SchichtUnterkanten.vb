@@ -138,7 +138,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
     <Browsable(True)>
     <DisplayName("Exceldatei Pfad")>
     <Description("Absoluter Pfad der auszuwertenden Excel Datei." & vbNewLine)>
-    <Editor(GetType(CBoxToolsCAD.CBoxTypeConverters.FileSelectTypeEditor_XLSX_OPEN), GetType(Drawing.Design.UITypeEditor))>
+    <Editor(GetType(CBoxToolsCAD.CBoxTypeConverters.FileSelectTypeEditor_XLSX_OPEN), GetType(System.Drawing.Design.UITypeEditor))>
     Public Property ExcelFilePath As String
         Get
             ExcelFilePath = pFilePathExcel
@@ -428,7 +428,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
     ''' Reads the points, places the ground-level blocks, then places lower-edge blocks and squares
     ''' for each matching column, all within one transaction.
     ''' </summary>
-    Private Function layerLowerEdge(ByRef AcadDoc As Document) As Boolean
+    Friend Function layerLowerEdge(ByRef AcadDoc As Document) As Boolean
         Dim tBoolReturn As Boolean = True
 
         If String.IsNullOrWhiteSpace(ExcelFilePath) = True OrElse File.Exists(ExcelFilePath) = False Then

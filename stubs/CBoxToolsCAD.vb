@@ -24,6 +24,33 @@ Namespace CBox_BASEGlobalTools
             Return id
         End Function
 
+        ''' <summary>The id of the block definition of that name; ObjectId.Null when there is none.</summary>
+        Public Function getBlockDefByBlockName(BlockName As String, Flag1 As Boolean, Flag2 As Boolean, Db As Database, Tr As Transaction) As ObjectId
+            Dim bt As BlockTable = Tr.GetObject(Db.BlockTableId, OpenMode.ForRead)
+            Return If(bt.Has(BlockName), bt(BlockName), ObjectId.Null)
+        End Function
+
+        ''' <summary>
+        ''' Appends a reference of the definition to the space, with one attribute reference per attribute
+        ''' definition; ObjectId.Null when the definition is not valid.
+        ''' </summary>
+        Public Function insertBlockRef(BlockDefId As ObjectId, Space As BlockTableRecord, Position As Point3d, Rotation As Double,
+                                       Scale As Scale3d, LayerId As ObjectId, Db As Database, Tr As Transaction) As ObjectId
+            If Not BlockDefId.IsValid Then Return ObjectId.Null
+            Dim bref As New BlockReference(Position, BlockDefId) With {.Rotation = Rotation, .ScaleFactors = Scale, .LayerId = LayerId}
+            Dim id As ObjectId = Space.AppendEntity(bref)
+            Tr.AddNewlyCreatedDBObject(bref, True)
+            For Each entId As ObjectId In CType(Tr.GetObject(BlockDefId, OpenMode.ForRead), BlockTableRecord)
+                Dim def As AttributeDefinition = TryCast(Tr.GetObject(entId, OpenMode.ForRead), AttributeDefinition)
+                If def Is Nothing Then Continue For
+                Dim att As New AttributeReference With {.Tag = def.Tag, .TextString = def.TextString, .Position = bref.ToWorld(def.Position),
+                                                        .Height = def.Height * Scale.Y, .LayerId = LayerId}
+                bref.AttributeCollection.AppendAttribute(att)
+                Tr.AddNewlyCreatedDBObject(att, True)
+            Next
+            Return id
+        End Function
+
         ''' <summary>True when the value matches any entry of the list; entries may hold wildcards.</summary>
         Public Function isStringPartOfList(Value As String, List As String(), Optional CaseSensitive As Boolean = False) As Boolean
             For Each entry As String In List

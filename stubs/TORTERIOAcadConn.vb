@@ -1,5 +1,6 @@
 ' Stand-in for the maker's AutoCAD helper library TORTERIOAcadConn: model space, selections,
 ' layers and the command line. Written from the project's calls.
+Imports System.Runtime.CompilerServices
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
@@ -57,6 +58,25 @@ Namespace TORTERIO.TORTERIOAcadConn
             Dim lt As LayerTable = Tr.GetObject(Db.LayerTableId, OpenMode.ForRead)
             If Not lt.Has(LayerName) Then Return Nothing
             Return Tr.GetObject(lt(LayerName), Mode)
+        End Function
+
+        ''' <summary>Sets the text of the attribute with that tag (any case); False when no attribute has it.</summary>
+        <Extension>
+        Public Function BlockRefSetAttValue(Atts As AttributeCollection, Tr As Transaction, Tag As String, Value As String,
+                                            F1 As Boolean, F2 As Boolean) As Boolean
+            For Each id As ObjectId In Atts
+                Dim att As AttributeReference = Tr.GetObject(id, OpenMode.ForWrite)
+                If String.Equals(att.Tag, Tag, StringComparison.OrdinalIgnoreCase) Then
+                    att.TextString = Value
+                    Return True
+                End If
+            Next
+            Return False
+        End Function
+
+        Public Function BlockRefSetAttValue(Tr As Transaction, Atts As AttributeCollection, Tag As String, Value As String,
+                                            F1 As Boolean, F2 As Boolean) As Boolean
+            Return Atts.BlockRefSetAttValue(Tr, Tag, Value, F1, F2)
         End Function
 
         ''' <summary>The point at the distance from the base point in the direction of the angle (radians, in XY).</summary>
