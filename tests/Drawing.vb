@@ -3,6 +3,9 @@ Imports System.IO
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 
+' The active drawing and the console are shared by every test: run them one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Module Drawing
 
     ''' <summary>Makes a fresh drawing the active one and returns it.</summary>
