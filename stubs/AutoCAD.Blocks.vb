@@ -75,10 +75,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property ScaleFactors As New Scale3d(1, 1, 1)
         Public ReadOnly Property AttributeCollection As AttributeCollection
 
+        Public Sub New()
+            AttributeCollection = New AttributeCollection(Me)
+        End Sub
+
         Public Sub New(position As Point3d, blockTableRecord As ObjectId)
+            Me.New()
             Me.Position = position
             Me.BlockTableRecord = blockTableRecord
-            AttributeCollection = New AttributeCollection(Me)
         End Sub
 
         Friend Overrides ReadOnly Property DxfName As String

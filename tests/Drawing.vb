@@ -3,7 +3,7 @@ Imports System.IO
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 
-' The active drawing and the console are shared by every test: run them one at a time.
+' The active drawing and the console are shared by all tests: run them one at a time.
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Module Drawing
