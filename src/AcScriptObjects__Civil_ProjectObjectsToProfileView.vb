@@ -145,6 +145,26 @@ Public Class AcScriptObjects__Civil_ProjectObjectsToProfileView : Inherits CBoxB
         ' Nothing is checked or changed in the drawing unless the module is activated. Otherwise
         ' only a warning is posted.
         If IsActivated(System.Reflection.Assembly.GetExecutingAssembly) Then
+            ResOK = projectObjectsToProfileView(AcadDoc)
+        Else
+            'Modul nicht aktiviert
+            If LanguageCodeShort.ToUpper.StartsWith("DE") Then
+                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName().Name & ").", Nothing, TORTERIOMessaging.MsgTypes.WarnungEinfach, False, Nothing)
+            Else
+                TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName().Name & ").", Nothing, TORTERIOMessaging.MsgTypes.WarnungEinfach, False, Nothing)
+            End If
+            ResOK = False
+        End If
+
+        executeFunction = ResOK
+    End Function
+
+    ''' <summary>
+    ''' The work behind the licence check: checks the settings, asks for the profile view and projects
+    ''' the point group's points into it.
+    ''' </summary>
+    Friend Function projectObjectsToProfileView(ByRef AcadDoc As Document) As Boolean
+        Dim ResOK As Boolean = True
 
             '####################################
             'Parameter prüfen.
@@ -371,17 +391,7 @@ Public Class AcScriptObjects__Civil_ProjectObjectsToProfileView : Inherits CBoxB
             'ENDE
             '####################################
 
-        Else
-            'Modul nicht aktiviert
-            If LanguageCodeShort.ToUpper.StartsWith("DE") Then
-                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName().Name & ").", Nothing, TORTERIOMessaging.MsgTypes.WarnungEinfach, False, Nothing)
-            Else
-                TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName().Name & ").", Nothing, TORTERIOMessaging.MsgTypes.WarnungEinfach, False, Nothing)
-            End If
-            ResOK = False
-        End If
-
-        executeFunction = ResOK
+        Return ResOK
     End Function
 
 

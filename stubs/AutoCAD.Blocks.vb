@@ -20,11 +20,23 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Class AttributeDefinition
         Inherits DBText
         Public Property Tag As String
+        Public Property IsMTextAttributeDefinition As Boolean
     End Class
 
+    ''' <summary>An attribute of a block reference; a multiline one also gives its text as MText.</summary>
     Public Class AttributeReference
         Inherits DBText
         Public Property Tag As String
+        Public Property IsMTextAttribute As Boolean
+
+        Public Property MTextAttribute As MText
+            Get
+                Return New MText With {.Contents = TextString, .Location = Position}
+            End Get
+            Set(value As MText)
+                TextString = value.Contents
+            End Set
+        End Property
     End Class
 
     ''' <summary>The ids of a block reference's attribute references, in the definition's order.</summary>

@@ -1,5 +1,5 @@
 ' Stand-in for AutoCAD's editor (Autodesk.AutoCAD.EditorInput): the command line is the console,
-' and selection by filter runs over model space.
+' selection by filter runs over model space, and a pick is a handle typed on standard input.
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 
@@ -61,6 +61,39 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Sub
     End Class
 
+    Public Class PromptEntityOptions
+        Public Property Message As String
+        Friend RejectMessage As String = ""
+        Private ReadOnly pAllowed As New List(Of Tuple(Of Type, Boolean))
+
+        Public Sub New(message As String)
+            Me.Message = message
+        End Sub
+
+        Public Sub SetRejectMessage(message As String)
+            RejectMessage = message
+        End Sub
+
+        ''' <summary>Allows the class; without exactMatch its subclasses too.</summary>
+        Public Sub AddAllowedClass(type As Type, exactMatch As Boolean)
+            pAllowed.Add(Tuple.Create(type, exactMatch))
+        End Sub
+
+        ''' <summary>True when no class is named or the object's class is allowed.</summary>
+        Friend Function Allows(obj As Object) As Boolean
+            Return pAllowed.Count = 0 OrElse pAllowed.Any(Function(a) If(a.Item2, obj.GetType Is a.Item1, a.Item1.IsInstanceOfType(obj)))
+        End Function
+    End Class
+
+    Public Class PromptEntityResult
+        Public ReadOnly Property Status As PromptStatus
+        Public ReadOnly Property ObjectId As ObjectId
+        Friend Sub New(status As PromptStatus, id As ObjectId)
+            Me.Status = status
+            ObjectId = id
+        End Sub
+    End Class
+
     Public Class Editor
         Private ReadOnly pDoc As Document
 
@@ -92,6 +125,23 @@ Namespace Autodesk.AutoCAD.EditorInput
             Next
             If found.Count = 0 Then Return New PromptSelectionResult(PromptStatus.Error, Nothing)
             Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(found.ToArray))
+        End Function
+
+        ''' <summary>
+        ''' Prints the prompt and reads the picked entity's handle (hex) from standard input. Anything but an
+        ''' entity of an allowed class prints the reject message and asks again; an empty line cancels.
+        ''' </summary>
+        Public Function GetEntity(options As PromptEntityOptions) As PromptEntityResult
+            Do
+                Console.Write(options.Message)
+                Dim line As String = Console.In.ReadLine()
+                If String.IsNullOrWhiteSpace(line) Then Return New PromptEntityResult(PromptStatus.Cancel, ObjectId.Null)
+                Dim handle As Long = 0
+                Long.TryParse(line.Trim, Globalization.NumberStyles.HexNumber, Nothing, handle)
+                Dim ent As Entity = TryCast(pDoc.Database.Find(New ObjectId(pDoc.Database, handle)), Entity)
+                If ent IsNot Nothing AndAlso Not ent.IsErased AndAlso options.Allows(ent) Then Return New PromptEntityResult(PromptStatus.OK, ent.ObjectId)
+                Console.WriteLine(options.RejectMessage)
+            Loop
         End Function
 
         ''' <summary>AutoCAD's wildcard match, case-insensitive: '*', '?', '#' and comma lists.</summary>

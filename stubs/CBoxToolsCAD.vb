@@ -44,7 +44,7 @@ Namespace CBox_BASEGlobalTools
                 Dim def As AttributeDefinition = TryCast(Tr.GetObject(entId, OpenMode.ForRead), AttributeDefinition)
                 If def Is Nothing Then Continue For
                 Dim att As New AttributeReference With {.Tag = def.Tag, .TextString = def.TextString, .Position = bref.ToWorld(def.Position),
-                                                        .Height = def.Height * Scale.Y, .LayerId = LayerId}
+                                                        .Height = def.Height * Scale.Y, .LayerId = LayerId, .IsMTextAttribute = def.IsMTextAttributeDefinition}
                 bref.AttributeCollection.AppendAttribute(att)
                 Tr.AddNewlyCreatedDBObject(att, True)
             Next

@@ -27,6 +27,11 @@ Namespace Autodesk.Civil.DatabaseServices
         Friend Overrides Function Vertices() As List(Of Point3d)
             Return New List(Of Point3d)(pVertices)
         End Function
+
+        ''' <summary>The alignment's profiles that are not erased, in creation order.</summary>
+        Public Function GetProfileIds() As ObjectIdCollection
+            Return New ObjectIdCollection(Database.Objects.OfType(Of Profile).Where(Function(p) p.AlignmentId = ObjectId).Select(Function(p) p.ObjectId).ToArray)
+        End Function
     End Class
 
 End Namespace

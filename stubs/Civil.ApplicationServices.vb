@@ -21,13 +21,15 @@ Namespace Autodesk.Civil.ApplicationServices
         Public ReadOnly Property PointGroups As PointGroupCollection
         Public ReadOnly Property Styles As StylesRoot
 
-        ''' <summary>The Civil view of a new drawing, with its "Standard" surface style.</summary>
+        ''' <summary>The Civil view of a new drawing, with its "Standard" surface, profile and profile label set styles.</summary>
         Friend Sub New(db As Database)
             Database = db
             CogoPoints = New CogoPointCollection(Me)
             PointGroups = New PointGroupCollection(Me)
             Styles = New StylesRoot(db)
             db.AddObject(New SurfaceStyle With {.Name = "Standard"}, ObjectId.Null)
+            db.AddObject(New ProfileStyle With {.Name = "Standard"}, ObjectId.Null)
+            db.AddObject(New ProfileLabelSetStyle With {.Name = "Standard"}, ObjectId.Null)
         End Sub
 
         Friend Function ModelSpaceId() As ObjectId

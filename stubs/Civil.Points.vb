@@ -40,6 +40,13 @@ Namespace Autodesk.Civil.DatabaseServices
             Return pDoc.Database.AddObject(New CogoPoint With {.PointNumber = number, .Location = location}, pDoc.ModelSpaceId)
         End Function
 
+        ''' <summary>A new point with the raw description, as above; its point number.</summary>
+        Public Function Add(location As Point3d, description As String, useNextPointNumSetting As Boolean) As UInteger
+            Dim pnt As CogoPoint = CType(pDoc.Database.Find(Add(location, useNextPointNumSetting)), CogoPoint)
+            pnt.RawDescription = description
+            Return pnt.PointNumber
+        End Function
+
         Public Function GetPointByPointNumber(pointNumber As UInteger) As ObjectId
             Return Points.First(Function(p) p.PointNumber = pointNumber).ObjectId
         End Function

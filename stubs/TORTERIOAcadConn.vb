@@ -1,5 +1,5 @@
 ' Stand-in for the maker's AutoCAD helper library TORTERIOAcadConn: model space, selections,
-' layers and the command line. Written from the project's calls.
+' layers, block references and the command line. Written from the project's calls.
 Imports System.Runtime.CompilerServices
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
@@ -77,6 +77,20 @@ Namespace TORTERIO.TORTERIOAcadConn
         Public Function BlockRefSetAttValue(Tr As Transaction, Atts As AttributeCollection, Tag As String, Value As String,
                                             F1 As Boolean, F2 As Boolean) As Boolean
             Return Atts.BlockRefSetAttValue(Tr, Tag, Value, F1, F2)
+        End Function
+
+        ''' <summary>Inserts the named block with its attribute references; ObjectId.Null and a message when it is not defined.</summary>
+        Public Function BlockRefInsert(Tr As Transaction, Space As BlockTableRecord, BlockName As String, Position As Point3d, LayerId As ObjectId,
+                                       Scale As Scale3d, Rotation As Double, Flag As Boolean, MsgType As TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes) As ObjectId
+            Dim id As ObjectId = CBox_BASEGlobalTools.insertBlockRef(CBox_BASEGlobalTools.getBlockDefByBlockName(BlockName, True, True, Space.Database, Tr),
+                                                                      Space, Position, Rotation, Scale, LayerId, Space.Database, Tr)
+            If id.IsNull Then TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Block-Definition not available '" & BlockName & "'.", Nothing, MsgType)
+            Return id
+        End Function
+
+        ''' <summary>The block reference's Index-th attribute reference, counted from 0.</summary>
+        Public Function BlockRefGetAttRef(Tr As Transaction, Atts As AttributeCollection, Index As Integer, Mode As OpenMode) As AttributeReference
+            Return Tr.GetObject(Atts(Index), Mode)
         End Function
 
         ''' <summary>The point at the distance from the base point in the direction of the angle (radians, in XY).</summary>
