@@ -121,14 +121,34 @@ Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 	''' functional code goes here
 	''' </summary>
 	Public Overrides Function executeFunction(ByVal AcadDoc As Document) As Boolean
-		' Each check below may set res to False; later steps run only while res is still True, so
-		' the first failure skips everything after it.
 		Dim res As Boolean = True
 
 		' The whole command runs only when the module is activated; otherwise only an error
 		' message is logged and False is returned.
 		If Me.IsActivated(Assembly.GetExecutingAssembly) Then
 			'IsActivated checks if company is allowed (current version ona all registed cboxentries and if registry value for module exists)
+
+			res = createSurfaceFromEntities(AcadDoc)
+
+		Else
+			If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
+				TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & Me.TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.MsgType_Error, False, Nothing)
+			Else
+				TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Module not activated (" & Me.TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.MsgType_Error, False, Nothing)
+			End If
+			res = False
+		End If
+
+		Return res
+	End Function
+
+	''' <summary>
+	''' The command's work behind the licence check: the surfaces from the objects on the filtered layers.
+	''' </summary>
+	Friend Function createSurfaceFromEntities(ByVal AcadDoc As Document) As Boolean
+		' Each check below may set res to False; later steps run only while res is still True, so
+		' the first failure skips everything after it.
+		Dim res As Boolean = True
 
 			If res Then
 				If String.IsNullOrWhiteSpace(pSurfaceName) Then
@@ -260,15 +280,6 @@ Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 					End If
 				End Try
 			End If
-
-		Else
-			If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
-				TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & Me.TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.MsgType_Error, False, Nothing)
-			Else
-				TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Module not activated (" & Me.TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.MsgType_Error, False, Nothing)
-			End If
-			res = False
-		End If
 
 		Return res
 	End Function

@@ -137,6 +137,29 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
 
         If Me.IsActivated(System.Reflection.Assembly.GetExecutingAssembly) Then
 
+            retVal = extendSurface(AcadDoc)
+
+        Else
+
+            If LanguageCodeShort.ToUpper.StartsWith("DE") Then
+                MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").")
+            Else
+                MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").")
+            End If
+            retVal = False
+
+        End If
+
+        Return retVal
+    End Function
+    ''' <summary>
+    ''' The command's work behind the licence check: the surface's boundary offset outward and a 3D
+    ''' polyline with extrapolated elevations.
+    ''' </summary>
+    Friend Function extendSurface(ByVal AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document) As Boolean
+
+        Dim retVal As Boolean = True
+
             If retVal Then
                 If String.IsNullOrWhiteSpace(pSurfaceName) Then
                     If LanguageCodeShort.ToUpper.StartsWith("DE") Then
@@ -408,17 +431,6 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
                 End Try
 
             End If
-
-        Else
-
-            If LanguageCodeShort.ToUpper.StartsWith("DE") Then
-                MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").")
-            Else
-                MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").")
-            End If
-            retVal = False
-
-        End If
 
         Return retVal
     End Function
