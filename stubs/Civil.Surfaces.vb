@@ -24,6 +24,7 @@ Namespace Autodesk.Civil.DatabaseServices
         Private ReadOnly pPoints As New List(Of Point3d)
         Private ReadOnly pBreaklines As New List(Of List(Of Point3d))
         Private pTriangles As TinSurfaceTriangleCollection
+        Private pBoundary As NTS.Geometry
 
         ''' <summary>A new empty surface in model space.</summary>
         Public Shared Function Create(db As Database, name As String) As ObjectId
@@ -91,6 +92,7 @@ Namespace Autodesk.Civil.DatabaseServices
             Dim edges As New Dictionary(Of (TinSurfaceVertex, TinSurfaceVertex), TinSurfaceEdge)
             Dim tris As New List(Of TinSurfaceTriangle)
             For Each g As NTS.Geometry In CType(builder.GetTriangles(gf), NTS.GeometryCollection).Geometries
+                If pBoundary IsNot Nothing AndAlso Not pBoundary.Contains(g.Centroid) Then Continue For
                 Dim v As New List(Of TinSurfaceVertex)
                 For Each c As NTS.Coordinate In g.Coordinates.Take(3)
                     If Not verts.ContainsKey((c.X, c.Y)) Then
@@ -116,6 +118,41 @@ Namespace Autodesk.Civil.DatabaseServices
                 If edges.TryGetValue((e.Vertex2, e.Vertex1), other) Then e.Neighbour = other.Triangle1
             Next
             Return New TinSurfaceTriangleCollection(tris)
+        End Function
+
+        ''' <summary>
+        ''' A new surface in the database holding the source's triangles clipped to the polygon in plan.
+        ''' NetTopologySuite nodes the source's triangles with the polygon; the pieces inside both become
+        ''' breaklines, at the source's elevations, and the surface keeps only the triangles inside them.
+        ''' </summary>
+        Public Shared Function CreateByCropping(db As Database, name As String, sourceId As ObjectId, polygon As Point3dCollection) As ObjectId
+            Dim source As TinSurface = CType(sourceId.Database.Find(sourceId), TinSurface)
+            Dim gf As New NTS.GeometryFactory
+            Dim ring As Func(Of IEnumerable(Of Point3d), NTS.Coordinate()) = Function(pts) pts.Concat({pts.First}).Select(Function(p) New NTS.Coordinate(p.X, p.Y)).ToArray
+            Dim area As NTS.Polygon = gf.CreatePolygon(ring(polygon))
+            Dim lines As New List(Of NTS.Geometry) From {area.ExteriorRing}
+            lines.AddRange(source.Triangles.Select(Function(t) gf.CreateLineString(ring({t.Vertex1.Location, t.Vertex2.Location, t.Vertex3.Location}))))
+            Dim polygonizer As New NetTopologySuite.Operation.Polygonize.Polygonizer
+            polygonizer.Add(gf.BuildGeometry(lines).Union)
+            Dim pieces As List(Of NTS.Geometry) = polygonizer.GetPolygons.Where(Function(g) area.Contains(g.InteriorPoint) AndAlso
+                                                                                  source.TriangleAt(g.InteriorPoint.X, g.InteriorPoint.Y) IsNot Nothing).ToList
+            Dim cropped As New TinSurface With {.Name = name, .pBoundary = gf.BuildGeometry(pieces).Union}
+            For Each piece As NTS.Geometry In pieces
+                cropped.AddBreakline(piece.Coordinates.Select(Function(c) New Point3d(c.X, c.Y, source.FindElevationAtXY(c.X, c.Y))).ToList)
+            Next
+            Return db.AddObject(cropped, db.Civil.ModelSpaceId)
+        End Function
+
+        ''' <summary>One solid on the layer from the surface down to the depth: every triangle extruded straight down, united.</summary>
+        Public Function CreateSolidsAtDepth(depth As Double, layerName As String, color As Integer) As ObjectIdCollection
+            If Triangles.Count = 0 Then Return New ObjectIdCollection
+            Dim solid As New Solid3d With {.Layer = layerName, .ColorIndex = color}
+            For Each t As TinSurfaceTriangle In Triangles
+                Dim prism As New Solid3d
+                prism.CreateExtrudedSolid(New Face(t.Vertex1.Location, t.Vertex2.Location, t.Vertex3.Location, True, True, True, True), New Vector3d(0, 0, -depth), New SweepOptions)
+                solid.BooleanOperation(BooleanOperationType.BoolUnite, prism)
+            Next
+            Return New ObjectIdCollection({Database.AddObject(solid, Database.Civil.ModelSpaceId)})
         End Function
 
         Private Function TriangleAt(x As Double, y As Double) As TinSurfaceTriangle
