@@ -197,7 +197,7 @@ Imports System.Xml.Serialization
                         ' The property set definition is created before any surface is checked, so
                         ' it exists before the first solid needs it.
                         If pPropertySetCreate = True Then
-                            C3DTools.PropertySetTools.createPropertySet_NORDELIN(AcadDoc.Database, tr)
+                            C3DTools.PropertySetTools.createPropertySet_3PGEO(AcadDoc.Database, tr)
                         End If
 
                         Dim DGMFilterNames As List(Of String) = C3DTools.getDgmNames(AcadDoc.Database, tr)
@@ -257,7 +257,7 @@ Imports System.Xml.Serialization
                                                 ' height, e.g. -12.5 + 3.0 = -9.5. A negative
                                                 ' extrusion height puts the top below the bottom.
                                                 Dim strDG As Double = strEG + pExtrudeHeight
-                                                C3DTools.PropertySetTools.addPropertiesToGeom_NORDELIN(AcadDoc.Database, tr, solid, strGebäudeID, strDG, strEG)
+                                                C3DTools.PropertySetTools.addPropertiesToGeom_3PGEO(AcadDoc.Database, tr, solid, strGebäudeID, strDG, strEG)
                                             Next
                                         End If
                                     End If

@@ -18,7 +18,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.EditorInput
 
-Imports C3DTools
+Imports TORTERIO.CBox.C3DTools
 
 Imports Autodesk.Civil
 Imports Autodesk.Civil.DatabaseServices
@@ -244,7 +244,7 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
 
                     ' Created inside the same transaction, so it is discarded if any later check
                     ' fails.
-                    If pPropertySetCreate Then C3DTools.PropertySetTools.createPropertySet_NORDELIN(AcadDoc.Database, trDB)
+                    If pPropertySetCreate Then C3DTools.PropertySetTools.createPropertySet_3PGEO(AcadDoc.Database, trDB)
 
                     'AUSWAHL der Objekte
                     Dim BreakAtNodeObjIDs As ObjectIdCollection = TORTERIOAcTools.selectMultipleCurves(AcadDoc, "",
