@@ -217,6 +217,28 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
         ' assembly. Otherwise the method returns False.
         If thisFunction.IsActivated(thisAssembly) Then 'verifies, if function can be used
             'SUB start
+            mRetBool = offsetTriangles(AcadDoc)
+            'SUB Ende
+        Else
+            If LanguageCodeShort.ToUpper.StartsWith("DE") Then
+                'German
+                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Auto, False, Nothing)
+            Else
+                'English (as default)
+                TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Auto, False, Nothing)
+            End If
+            mRetBool = False
+        End If
+
+
+        Return mRetBool
+    End Function
+
+    ''' <summary>
+    ''' The work behind the licence check: the named surface's triangles as offset 3D faces or as three union solids.
+    ''' </summary>
+    Friend Function offsetTriangles(AcadDoc As Document) As Boolean
+        Dim mRetBool As Boolean = True
 
             '##########################################################################################
             'check parameters HERE
@@ -563,23 +585,8 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                 End Try
             End If
 
-
-            'SUB Ende
-        Else
-            If LanguageCodeShort.ToUpper.StartsWith("DE") Then
-                'German
-                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Auto, False, Nothing)
-            Else
-                'English (as default)
-                TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Auto, False, Nothing)
-            End If
-            mRetBool = False
-        End If
-
-
         Return mRetBool
     End Function
-
 
     ''' <summary>
     ''' Builds a cylinder of radius pOffsetDist from Vertex1 to Vertex2. The circle is placed at

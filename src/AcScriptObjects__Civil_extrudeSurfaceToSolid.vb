@@ -161,6 +161,31 @@ Imports System.Xml.Serialization
 
 #End Region 'Check activation
 
+                ret = extrudeSurfaces(AcadDoc)
+
+            Else
+                If LanguageCodeShort.ToUpper.StartsWith("DE") = True Then
+                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", vbNullString, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WARNING)
+
+                Else
+                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", vbNullString, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WARNING)
+                End If
+                ret = False
+            End If
+
+
+        End With
+
+
+        Return ret
+    End Function
+
+    ''' <summary>
+    ''' The work behind the licence check: solids at depth for the surfaces that match the filter.
+    ''' </summary>
+    Friend Function extrudeSurfaces(ByVal AcadDoc As Document) As Boolean
+        Dim ret As Boolean = True
+
 #Region "Routine"
                 '*/*/*/*/*/*/*/*/* Start Function Details */*/*/*/*/*/*/*/*/*/*
 
@@ -301,21 +326,6 @@ Imports System.Xml.Serialization
 
                 '*/*/*/*/*/*/*/*/* End Function Details */*/*/*/*/*/*/*/*/*/*/*/*
 #End Region ' Routine
-
-            Else
-                If LanguageCodeShort.ToUpper.StartsWith("DE") = True Then
-                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", vbNullString, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WARNING)
-
-                Else
-                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", vbNullString, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WARNING)
-                End If
-                ret = False
-            End If
-
-
-        End With
-
-
         Return ret
     End Function
 

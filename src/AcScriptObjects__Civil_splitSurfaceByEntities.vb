@@ -205,6 +205,26 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
         ' Nothing runs unless the module is activated for this assembly.
         If AcScriptObjects__Civil_splitSurfaceByEntities.IsActivated(asm) Then
 
+            bReturn = splitSurface(AcadDoc)
+
+        Else
+            If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
+                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Critikal, False, Nothing)
+            Else
+                TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Critikal, False, Nothing)
+            End If
+            bReturn = False
+        End If
+
+        Return bReturn
+    End Function
+
+    ''' <summary>
+    ''' The work behind the licence check: one new surface per polygon, cropped from the source surface.
+    ''' </summary>
+    Friend Function splitSurface(ByVal AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document) As Boolean
+        Dim bReturn As Boolean = True
+
             If bReturn Then
                 If String.IsNullOrWhiteSpace(pSurfaceNameToSplit) Then
                     If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
@@ -374,15 +394,6 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
                 End Try
 
             End If
-
-        Else
-            If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
-                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Critikal, False, Nothing)
-            Else
-                TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Critikal, False, Nothing)
-            End If
-            bReturn = False
-        End If
 
         Return bReturn
     End Function
