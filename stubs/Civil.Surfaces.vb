@@ -1,6 +1,7 @@
 ' Stand-in for Civil 3D's surfaces (Autodesk.Civil.DatabaseServices): a TIN surface keeps its
 ' vertices and breaklines; NetTopologySuite triangulates them (conforming Delaunay, the breaklines
 ' as constraints) into triangles, edges and vertices that know their neighbours.
+' A surface cropped by a polygon triangulates the clipped pieces of its source's triangles instead.
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports NetTopologySuite.Triangulate
@@ -24,7 +25,8 @@ Namespace Autodesk.Civil.DatabaseServices
         Private ReadOnly pPoints As New List(Of Point3d)
         Private ReadOnly pBreaklines As New List(Of List(Of Point3d))
         Private pTriangles As TinSurfaceTriangleCollection
-        Private pBoundary As NTS.Geometry
+        ''' <summary>The pieces of a cropped surface: they are triangulated, not its vertices.</summary>
+        Private pPieces As NTS.Geometry
 
         ''' <summary>A new empty surface in model space.</summary>
         Public Shared Function Create(db As Database, name As String) As ObjectId
@@ -91,8 +93,7 @@ Namespace Autodesk.Civil.DatabaseServices
             Dim verts As New Dictionary(Of (Double, Double), TinSurfaceVertex)
             Dim edges As New Dictionary(Of (TinSurfaceVertex, TinSurfaceVertex), TinSurfaceEdge)
             Dim tris As New List(Of TinSurfaceTriangle)
-            For Each g As NTS.Geometry In CType(builder.GetTriangles(gf), NTS.GeometryCollection).Geometries
-                If pBoundary IsNot Nothing AndAlso Not pBoundary.Contains(g.Centroid) Then Continue For
+            For Each g As NTS.Geometry In CType(If(pPieces Is Nothing, builder.GetTriangles(gf), Polygon.ConstrainedDelaunayTriangulator.Triangulate(pPieces)), NTS.GeometryCollection).Geometries
                 Dim v As New List(Of TinSurfaceVertex)
                 For Each c As NTS.Coordinate In g.Coordinates.Take(3)
                     If Not verts.ContainsKey((c.X, c.Y)) Then
@@ -122,8 +123,8 @@ Namespace Autodesk.Civil.DatabaseServices
 
         ''' <summary>
         ''' A new surface in the database holding the source's triangles clipped to the polygon in plan.
-        ''' NetTopologySuite nodes the source's triangles with the polygon; the pieces inside both become
-        ''' breaklines, at the source's elevations, and the surface keeps only the triangles inside them.
+        ''' NetTopologySuite nodes the source's triangles with the polygon on a 1e-6 grid; the pieces inside
+        ''' both, at the elevations of their source triangles, are the new surface's triangulated area.
         ''' </summary>
         Public Shared Function CreateByCropping(db As Database, name As String, sourceId As ObjectId, polygon As Point3dCollection) As ObjectId
             Dim source As TinSurface = CType(sourceId.Database.Find(sourceId), TinSurface)
@@ -133,13 +134,19 @@ Namespace Autodesk.Civil.DatabaseServices
             Dim lines As New List(Of NTS.Geometry) From {area.ExteriorRing}
             lines.AddRange(source.Triangles.Select(Function(t) gf.CreateLineString(ring({t.Vertex1.Location, t.Vertex2.Location, t.Vertex3.Location}))))
             Dim polygonizer As New NetTopologySuite.Operation.Polygonize.Polygonizer
-            polygonizer.Add(gf.BuildGeometry(lines).Union)
-            Dim pieces As List(Of NTS.Geometry) = polygonizer.GetPolygons.Where(Function(g) area.Contains(g.InteriorPoint) AndAlso
-                                                                                  source.TriangleAt(g.InteriorPoint.X, g.InteriorPoint.Y) IsNot Nothing).ToList
-            Dim cropped As New TinSurface With {.Name = name, .pBoundary = gf.BuildGeometry(pieces).Union}
-            For Each piece As NTS.Geometry In pieces
-                cropped.AddBreakline(piece.Coordinates.Select(Function(c) New Point3d(c.X, c.Y, source.FindElevationAtXY(c.X, c.Y))).ToList)
+            polygonizer.Add(NetTopologySuite.Operation.OverlayNG.UnaryUnionNG.Union(gf.BuildGeometry(lines), New NTS.PrecisionModel(1000000.0)))
+            Dim cropped As New TinSurface With {.Name = name}
+            Dim pieces As New List(Of NTS.Geometry)
+            For Each piece As NTS.Geometry In polygonizer.GetPolygons
+                Dim t As TinSurfaceTriangle = source.TriangleAt(piece.InteriorPoint.X, piece.InteriorPoint.Y)
+                If t Is Nothing OrElse Not area.Contains(piece.InteriorPoint) Then Continue For
+                pieces.Add(piece)
+                For Each c As NTS.Coordinate In piece.Coordinates
+                    Dim w As Double() = t.Weights(c.X, c.Y)
+                    cropped.AddVertex(New Point3d(c.X, c.Y, w(0) * t.Vertex1.Location.Z + w(1) * t.Vertex2.Location.Z + w(2) * t.Vertex3.Location.Z))
+                Next
             Next
+            cropped.pPieces = gf.BuildGeometry(pieces)
             Return db.AddObject(cropped, db.Civil.ModelSpaceId)
         End Function
 
