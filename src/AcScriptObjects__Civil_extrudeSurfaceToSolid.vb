@@ -161,6 +161,31 @@ Imports System.Xml.Serialization
 
 #End Region 'Check activation
 
+                ret = extrudeSurfaces(AcadDoc)
+
+            Else
+                If LanguageCodeShort.ToUpper.StartsWith("DE") = True Then
+                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", vbNullString, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WARNING)
+
+                Else
+                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", vbNullString, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WARNING)
+                End If
+                ret = False
+            End If
+
+
+        End With
+
+
+        Return ret
+    End Function
+
+    ''' <summary>
+    ''' The work behind the licence check: solids at depth for the surfaces that match the filter.
+    ''' </summary>
+    Friend Function extrudeSurfaces(ByVal AcadDoc As Document) As Boolean
+        Dim ret As Boolean = True
+
 #Region "Routine"
                 '*/*/*/*/*/*/*/*/* Start Function Details */*/*/*/*/*/*/*/*/*/*
 
@@ -197,7 +222,7 @@ Imports System.Xml.Serialization
                         ' The property set definition is created before any surface is checked, so
                         ' it exists before the first solid needs it.
                         If pPropertySetCreate = True Then
-                            C3DTools.PropertySetTools.createPropertySet_NORDELIN(AcadDoc.Database, tr)
+                            C3DTools.PropertySetTools.createPropertySet_3PGEO(AcadDoc.Database, tr)
                         End If
 
                         Dim DGMFilterNames As List(Of String) = C3DTools.getDgmNames(AcadDoc.Database, tr)
@@ -257,7 +282,7 @@ Imports System.Xml.Serialization
                                                 ' height, e.g. -12.5 + 3.0 = -9.5. A negative
                                                 ' extrusion height puts the top below the bottom.
                                                 Dim strDG As Double = strEG + pExtrudeHeight
-                                                C3DTools.PropertySetTools.addPropertiesToGeom_NORDELIN(AcadDoc.Database, tr, solid, strGebäudeID, strDG, strEG)
+                                                C3DTools.PropertySetTools.addPropertiesToGeom_3PGEO(AcadDoc.Database, tr, solid, strGebäudeID, strDG, strEG)
                                             Next
                                         End If
                                     End If
@@ -301,21 +326,6 @@ Imports System.Xml.Serialization
 
                 '*/*/*/*/*/*/*/*/* End Function Details */*/*/*/*/*/*/*/*/*/*/*/*
 #End Region ' Routine
-
-            Else
-                If LanguageCodeShort.ToUpper.StartsWith("DE") = True Then
-                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", vbNullString, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WARNING)
-
-                Else
-                    TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", vbNullString, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WARNING)
-                End If
-                ret = False
-            End If
-
-
-        End With
-
-
         Return ret
     End Function
 

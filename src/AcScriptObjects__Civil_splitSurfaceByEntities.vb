@@ -18,7 +18,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.EditorInput
 
-Imports C3DTools
+Imports TORTERIO.CBox.C3DTools
 
 Imports Autodesk.Civil
 Imports Autodesk.Civil.DatabaseServices
@@ -205,6 +205,26 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
         ' Nothing runs unless the module is activated for this assembly.
         If AcScriptObjects__Civil_splitSurfaceByEntities.IsActivated(asm) Then
 
+            bReturn = splitSurface(AcadDoc)
+
+        Else
+            If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
+                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Critikal, False, Nothing)
+            Else
+                TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Critikal, False, Nothing)
+            End If
+            bReturn = False
+        End If
+
+        Return bReturn
+    End Function
+
+    ''' <summary>
+    ''' The work behind the licence check: one new surface per polygon, cropped from the source surface.
+    ''' </summary>
+    Friend Function splitSurface(ByVal AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document) As Boolean
+        Dim bReturn As Boolean = True
+
             If bReturn Then
                 If String.IsNullOrWhiteSpace(pSurfaceNameToSplit) Then
                     If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
@@ -244,7 +264,7 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
 
                     ' Created inside the same transaction, so it is discarded if any later check
                     ' fails.
-                    If pPropertySetCreate Then C3DTools.PropertySetTools.createPropertySet_NORDELIN(AcadDoc.Database, trDB)
+                    If pPropertySetCreate Then C3DTools.PropertySetTools.createPropertySet_3PGEO(AcadDoc.Database, trDB)
 
                     'AUSWAHL der Objekte
                     Dim BreakAtNodeObjIDs As ObjectIdCollection = TORTERIOAcTools.selectMultipleCurves(AcadDoc, "",
@@ -374,15 +394,6 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
                 End Try
 
             End If
-
-        Else
-            If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
-                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Critikal, False, Nothing)
-            Else
-                TORTERIOMessaging.MessageAdd2("Module not activated (" & TORTERIORegAppName & "/" & Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.Critikal, False, Nothing)
-            End If
-            bReturn = False
-        End If
 
         Return bReturn
     End Function
