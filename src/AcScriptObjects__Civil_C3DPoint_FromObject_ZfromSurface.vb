@@ -188,6 +188,29 @@ Public Class AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface
         ' Nothing is read or written unless the module is activated for this assembly.
         If Me.IsActivated(System.Reflection.Assembly.GetExecutingAssembly) Then
 
+            fRet = createPointsFromObjects(AcadDoc)
+        Else
+
+            'not licensed...
+            If LanguageCodeShort.ToUpper.StartsWith("DE") Then
+                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & Me.TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.VBA, False, Nothing)
+            Else
+                TORTERIOMessaging.MessageAdd2("Module not activated (" & Me.TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.VBA, False, Nothing)
+            End If
+
+            fRet = False
+        End If
+
+        Return fRet
+    End Function
+
+    ''' <summary>
+    ''' The work behind the licence check: the multileaders become COGO points with the surface
+    ''' elevation, optionally in the point group.
+    ''' </summary>
+    Friend Function createPointsFromObjects(AcadDoc As Autodesk.AutoCAD.ApplicationServices.Document) As Boolean
+        Dim fRet As Boolean = True
+
             If fRet Then
                 ' An empty object type also results when the converter receives display text
                 ' it does not know.
@@ -473,17 +496,6 @@ Public Class AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface
                     If acadDocLock IsNot Nothing Then acadDocLock.Dispose()
                 End Try
             End If
-        Else
-
-            'not licensed...
-            If LanguageCodeShort.ToUpper.StartsWith("DE") Then
-                TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & Me.TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.VBA, False, Nothing)
-            Else
-                TORTERIOMessaging.MessageAdd2("Module not activated (" & Me.TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").", Nothing, TORTERIOMessaging.MsgTypes.VBA, False, Nothing)
-            End If
-
-            fRet = False
-        End If
 
         Return fRet
     End Function

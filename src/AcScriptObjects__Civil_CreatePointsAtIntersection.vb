@@ -163,6 +163,7 @@ Public Class AcScriptObjects__Civil_CreatePointsAtIntersection
         ' Without activation, the message names the app and assembly, and bOK stops every later
         ' step.
         If Me.IsActivated(System.Reflection.Assembly.GetExecutingAssembly()) Then
+            bOK = createPointsAtIntersections(AcadDoc)
         Else
             If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
                 TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Modul nicht aktiviert (" & TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & ").")
@@ -172,6 +173,18 @@ Public Class AcScriptObjects__Civil_CreatePointsAtIntersection
             bOK = False
         End If
 
+
+
+
+        Return bOK
+    End Function
+
+    ''' <summary>
+    ''' The work behind the licence check: COGO points at the plan crossings of the pipe curves with
+    ''' the crossing curves, and one point group per crossing layer.
+    ''' </summary>
+    Friend Function createPointsAtIntersections(AcadDoc As Document) As Boolean
+        Dim bOK As Boolean = True
 
         Dim selectPipeCurves As ObjectIdCollection = Nothing
         If bOK Then
@@ -337,7 +350,6 @@ Public Class AcScriptObjects__Civil_CreatePointsAtIntersection
             End Try
 
         End If
-
 
         Return bOK
     End Function

@@ -167,6 +167,24 @@ Public Class AcScriptObjects__Civil_C3DPointGroupAddAlignmentName
             ' Nothing is selected or changed unless the module is activated. Otherwise only a
             ' message is written and False is returned.
             If Me.IsActivated(System.Reflection.Assembly.GetExecutingAssembly()) = True Then
+                  tBoolWork = addPointsToAlignmentGroups(AcadDoc)
+            Else
+                  'the application is not activated
+                  If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") = True Then
+                        MessageAdd2("Modul nicht aktiviert (" & Me.TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & ").", Nothing, MsgTypes.Undefined, False, Nothing)
+                  Else
+                        MessageAdd2("Module not activated (" & Me.TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & ").", Nothing, MsgTypes.Undefined, False, Nothing)
+                  End If
+                  tBoolWork = False
+            End If
+            Return tBoolWork
+      End Function
+      ''' <summary>
+      ''' The work behind the licence check: the points near alignments, in point groups named from
+      ''' point and alignment.
+      ''' </summary>
+      Friend Function addPointsToAlignmentGroups(AcadDoc As Document) As Boolean
+            Dim tBoolWork As Boolean = True
                   Dim tAlignments As ObjectIdCollection = Nothing
 
                   Dim tSelLayers_Alignment As String
@@ -397,15 +415,6 @@ Public Class AcScriptObjects__Civil_C3DPointGroupAddAlignmentName
                               End If
                         End Try
                   End If
-            Else
-                  'the application is not activated
-                  If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") = True Then
-                        MessageAdd2("Modul nicht aktiviert (" & Me.TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & ").", Nothing, MsgTypes.Undefined, False, Nothing)
-                  Else
-                        MessageAdd2("Module not activated (" & Me.TORTERIORegAppName & "/" & System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & ").", Nothing, MsgTypes.Undefined, False, Nothing)
-                  End If
-                  tBoolWork = False
-            End If
             Return tBoolWork
       End Function
       Private Function getPointGroupNameFromLayerName(Layername As String) As String

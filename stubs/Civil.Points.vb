@@ -21,6 +21,12 @@ Namespace Autodesk.Civil.DatabaseServices
                 Return Location.Z
             End Get
         End Property
+
+        Friend Overrides ReadOnly Property DxfName As String
+            Get
+                Return "AECC_COGO_POINT"
+            End Get
+        End Property
     End Class
 
     Public Class CogoPointCollection
@@ -38,6 +44,13 @@ Namespace Autodesk.Civil.DatabaseServices
         Public Function Add(location As Point3d, useNextPointNumSetting As Boolean) As ObjectId
             Dim number As UInteger = If(Points.Any, Points.Max(Function(p) p.PointNumber), 0UI) + 1UI
             Return pDoc.Database.AddObject(New CogoPoint With {.PointNumber = number, .Location = location}, pDoc.ModelSpaceId)
+        End Function
+
+        ''' <summary>A new point with the raw description; returns its point number.</summary>
+        Public Function Add(location As Point3d, description As String, useNextPointNumSetting As Boolean) As UInteger
+            Dim p As CogoPoint = CType(pDoc.Database.Find(Add(location, useNextPointNumSetting)), CogoPoint)
+            p.RawDescription = description
+            Return p.PointNumber
         End Function
 
         Public Function GetPointByPointNumber(pointNumber As UInteger) As ObjectId
