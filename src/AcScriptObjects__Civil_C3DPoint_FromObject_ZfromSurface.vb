@@ -282,7 +282,7 @@ Public Class AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface
                             If LanguageCodeShort.ToUpper.StartsWith("DE") Then
                                 TORTERIOMessaging.MessageAdd2("Keine (gültigen) Objekte auf Layer '" & pSelectionLayers & "' gefunden.", Nothing, TORTERIOMessaging.MsgTypes.VBA, False, Nothing)
                             Else
-                                TORTERIOMessaging.MessageAdd2("No (valid) alignments found on layer '" & pSelectionLayers & "'.", Nothing, TORTERIOMessaging.MsgTypes.VBA, False, Nothing)
+                                TORTERIOMessaging.MessageAdd2("No (valid) objects found on layer '" & pSelectionLayers & "'.", Nothing, TORTERIOMessaging.MsgTypes.VBA, False, Nothing)
                             End If
 
                             fRet = False
