@@ -21,6 +21,12 @@ Namespace Autodesk.Civil.DatabaseServices
                 Return Location.Z
             End Get
         End Property
+
+        Friend Overrides ReadOnly Property DxfName As String
+            Get
+                Return "AECC_COGO_POINT"
+            End Get
+        End Property
     End Class
 
     Public Class CogoPointCollection
