@@ -1,5 +1,8 @@
-' Test helpers: a fresh active drawing, model space, and the console output of a call.
+' Test helpers: a fresh active drawing, drawing and defining blocks in it, its model space, and the
+' console output of a call.
+Imports System.Globalization
 Imports System.IO
+Imports System.Threading
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 
@@ -42,5 +45,42 @@ Public Module Drawing
         End Try
         Return sw.ToString
     End Function
+
+    ''' <summary>Runs the call in en-US (messages and number formats); its result and what it wrote.</summary>
+    Public Function RunInEnglish(f As Func(Of Boolean)) As (Ok As Boolean, Text As String)
+        Dim ui As CultureInfo = Thread.CurrentThread.CurrentUICulture, cu As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
+        Try
+            Dim ok As Boolean
+            Dim text As String = Output(Sub() ok = f())
+            Return (ok, text)
+        Finally
+            Thread.CurrentThread.CurrentUICulture = ui
+            Thread.CurrentThread.CurrentCulture = cu
+        End Try
+    End Function
+
+    ''' <summary>The model space entities of the type, in creation order.</summary>
+    Public Function InModelSpace(Of T As Entity)(doc As Document) As List(Of T)
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim ms As BlockTableRecord = TORTERIO.TORTERIOAcadConn.getModelSpace(tr, doc.Database, OpenMode.ForRead)
+            Return ms.Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of T).ToList
+        End Using
+    End Function
+
+    ''' <summary>Defines a block with the entities, as a user would.</summary>
+    Public Sub DefineBlock(doc As Document, name As String, ParamArray entities As Entity())
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim btr As New BlockTableRecord With {.Name = name}
+            CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite), BlockTable).Add(btr)
+            tr.AddNewlyCreatedDBObject(btr, True)
+            For Each ent As Entity In entities
+                btr.AppendEntity(ent)
+                tr.AddNewlyCreatedDBObject(ent, True)
+            Next
+            tr.Commit()
+        End Using
+    End Sub
 
 End Module

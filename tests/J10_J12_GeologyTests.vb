@@ -1,9 +1,7 @@
 ' J10-J12: geology from Excel. Lower edges (SchichtUnterkanten.layerLowerEdge), contamination
 ' (SchichtKontamination.executeFunction, which has no licence check) and contamination table blocks
 ' (SchichtKontaminationTabellenBlock.layerContamination). Each test writes its .xlsx with EPPlus.
-Imports System.Globalization
 Imports System.IO
-Imports System.Threading
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
@@ -57,46 +55,10 @@ Public Class J10_J12_GeologyTests
         Return New AttributeDefinition With {.Tag = tag, .Position = New Point3d(x, y, 0), .Height = 0.8}
     End Function
 
-    Private Shared Sub DefineBlock(doc As Document, name As String, ParamArray entities As Entity())
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim bt As BlockTable = tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite)
-            Dim btr As New BlockTableRecord With {.Name = name}
-            bt.Add(btr)
-            tr.AddNewlyCreatedDBObject(btr, True)
-            For Each ent As Entity In entities
-                btr.AppendEntity(ent)
-                tr.AddNewlyCreatedDBObject(ent, True)
-            Next
-            tr.Commit()
-        End Using
-    End Sub
-
-    ''' <summary>Runs the call in en-US (messages and number formats) and returns its result and messages.</summary>
-    Private Shared Function Run(f As Func(Of Boolean)) As (Ok As Boolean, Text As String)
-        Dim ui As CultureInfo = Thread.CurrentThread.CurrentUICulture, cu As CultureInfo = Thread.CurrentThread.CurrentCulture
-        Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")
-        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
-        Try
-            Dim ok As Boolean
-            Dim text As String = Output(Sub() ok = f())
-            Return (ok, text)
-        Finally
-            Thread.CurrentThread.CurrentUICulture = ui
-            Thread.CurrentThread.CurrentCulture = cu
-        End Try
-    End Function
-
-    ''' <summary>The model space entities of the type, in creation order.</summary>
-    Private Shared Function InSpace(Of T As Entity)(doc As Document) As List(Of T)
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Return getModelSpace(tr, doc.Database, OpenMode.ForRead).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of T).ToList
-        End Using
-    End Function
-
     ''' <summary>Each block reference as "layer position TAG=value ...".</summary>
     Private Shared Function Blocks(doc As Document) As List(Of String)
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Return InSpace(Of BlockReference)(doc).Select(Function(b) b.Layer & " " & b.Position.ToString & " " &
+            Return InModelSpace(Of BlockReference)(doc).Select(Function(b) b.Layer & " " & b.Position.ToString & " " &
                 String.Join(" ", b.AttributeCollection.Select(Function(id) CType(tr.GetObject(id, OpenMode.ForRead), AttributeReference)).
                                  Select(Function(a) a.Tag & "=" & a.TextString))).ToList
         End Using
@@ -132,12 +94,12 @@ Public Class J10_J12_GeologyTests
     Public Sub J10_LowerEdgesGiveBaseBlocksAndLowerEdgeBlocksWithTurnedSquares()
         Dim doc As Document = GeologyDrawing()
         Dim m = LowerEdgeModule(LowerEdgeSheet())
-        Dim res = Run(Function() m.layerLowerEdge(doc))
+        Dim res = RunInEnglish(Function() m.layerLowerEdge(doc))
         Assert.True(res.Ok, res.Text)
         ' "Ton" fails the filter "S*": only the Sand lower edges are placed.
         Assert.Equal({"Gelände (100,200,50) BEZ=P1 HOEHE=50", "Gelände (130,200,51) BEZ=P2 HOEHE=51",
                       "UK_Sand (100,200,48) BEZ=Sand HOEHE=48", "UK_Sand (130,200,49.5) BEZ=Sand HOEHE=49.5"}, Blocks(doc))
-        Dim squares As List(Of Polyline3d) = InSpace(Of Polyline3d)(doc)
+        Dim squares As List(Of Polyline3d) = InModelSpace(Of Polyline3d)(doc)
         Assert.Equal(2, squares.Count)
         AssertSquare(squares(0), "UK_Sand", New Point3d(100, 200, 48), 10)
         AssertSquare(squares(1), "UK_Sand", New Point3d(130, 200, 49.5), 10)
@@ -153,11 +115,11 @@ Public Class J10_J12_GeologyTests
             ("Farben", New Object(,) {{"A", "255,0,0"}, {"B", "0;128;255"}}))
         Dim m As New AcScriptObjects__Civil_Geologie_SchichtKontamination With {
             .ExcelFilePath = file, .ExcelSheetName = "Daten", .ExcelSheetNameColors = "Farben", .LayerNameGrid = "Raster", .GridSize = 4}
-        Dim res = Run(Function() m.executeFunction(doc))
+        Dim res = RunInEnglish(Function() m.executeFunction(doc))
         Assert.True(res.Ok, res.Text)
         Assert.Equal({"UK_A_00_50 (100,200,49.5) BEZ=P1 HOEHE=49.5", "UK_B_01_50 (100,200,48.5) BEZ=P1 HOEHE=48.5",
                       "UK_A_00_50 (130,200,50.5) BEZ=P2 HOEHE=50.5"}, Blocks(doc))
-        Dim squares As List(Of Polyline3d) = InSpace(Of Polyline3d)(doc)
+        Dim squares As List(Of Polyline3d) = InModelSpace(Of Polyline3d)(doc)
         Assert.Equal(3, squares.Count)
         AssertSquare(squares(1), "UK_B_01_50", New Point3d(100, 200, 48.5), 4)
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -178,14 +140,14 @@ Public Class J10_J12_GeologyTests
             ("Farben", New Object(,) {{"A", "255,0,0"}, {"B", "0,0,255"}}))
         Dim m As New AcScriptObjects__Civil_Geologie_SchichtKontaminationTabellenBlock With {
             .ExcelFilePath = file, .ExcelSheetName = "Daten", .ExcelSheetNameColors = "Farben"}
-        Dim res = Run(Function() m.layerContamination(doc))
+        Dim res = RunInEnglish(Function() m.layerContamination(doc))
         Assert.True(res.Ok, res.Text)
         ' The block is 2.5 high: from its top line down to the S04 attribute, so P1's second block sits 2.5 lower.
         Assert.Equal({"Gelände (100,200,0) S01=P1 S02=0,0 S03=1 S04=A", "Gelände (100,197.5,0) S01=P1 S02=1 S03=2 S04=B",
                       "Gelände (130,200,0) S01=P2 S02=0,0 S03=0.5 S04=C"}, Blocks(doc))
         ' C has no colour entry: black.
         Assert.Equal({"255,0,0", "0,0,255", "0,0,0"},
-                     InSpace(Of BlockReference)(doc).Select(Function(b) b.Color.Red & "," & b.Color.Green & "," & b.Color.Blue))
+                     InModelSpace(Of BlockReference)(doc).Select(Function(b) b.Color.Red & "," & b.Color.Green & "," & b.Color.Blue))
     End Sub
 
     <Fact>
@@ -198,10 +160,10 @@ Public Class J10_J12_GeologyTests
             Dim doc As Document = GeologyDrawing(c.Item3)
             Dim m = LowerEdgeModule(c.Item1)
             m.ExcelSheetName = c.Item2
-            Dim res = Run(Function() m.layerLowerEdge(doc))
+            Dim res = RunInEnglish(Function() m.layerLowerEdge(doc))
             Assert.False(res.Ok)
             Assert.Contains(c.Item4, res.Text)
-            Assert.Single(InSpace(Of Entity)(doc))
+            Assert.Single(InModelSpace(Of Entity)(doc))
             Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
                 Assert.Null(getLayerDef(tr, doc.Database, "UK_Sand", OpenMode.ForRead))
             End Using
@@ -211,7 +173,7 @@ Public Class J10_J12_GeologyTests
         Dim k As New AcScriptObjects__Civil_Geologie_SchichtKontamination With {
             .ExcelFilePath = Workbook(("Daten", New Object(,) {{Nothing, Nothing, Nothing, Nothing, -1.0}, {"P1", 100, 200, 50, "A"}})),
             .ExcelSheetName = "Daten", .ExcelSheetNameColors = "Nope", .LayerNameGrid = "Raster"}
-        Dim res2 = Run(Function() k.executeFunction(doc2))
+        Dim res2 = RunInEnglish(Function() k.executeFunction(doc2))
         Assert.True(res2.Ok, res2.Text)
         Assert.Contains("Found no colortable with the name'Nope'.", res2.Text)
         Using tr As Transaction = doc2.Database.TransactionManager.StartTransaction()
@@ -229,7 +191,7 @@ Public Class J10_J12_GeologyTests
             {"P1", 100, 200, 50, 49, 48},
             {"P2", 130, 200, 51, 50, "tief"},
             {"P3", "abc", 200, 51, 50, 49}})))
-        Dim res = Run(Function() m.layerLowerEdge(doc))
+        Dim res = RunInEnglish(Function() m.layerLowerEdge(doc))
         Assert.True(res.Ok, res.Text)
         Assert.Contains("Points in rows '5' could not be read correctly.", res.Text)
         Assert.Contains("Cell in row4 and column Sand could not be parsed.", res.Text)

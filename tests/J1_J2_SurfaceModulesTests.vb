@@ -15,14 +15,6 @@ Public Class J1_J2_SurfaceModulesTests
         End Using
     End Function
 
-    ''' <summary>The model space entities of the type, in creation order.</summary>
-    Private Shared Function InModelSpace(Of T As Entity)(doc As Document) As List(Of T)
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim ms As BlockTableRecord = TORTERIO.TORTERIOAcadConn.getModelSpace(tr, doc.Database, OpenMode.ForRead)
-            Return ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of T).ToList
-        End Using
-    End Function
-
     Private Shared Function Vertices(c As Curve) As List(Of Point3d)
         Dim pts As New Point3dCollection
         c.GetStretchPoints(pts)

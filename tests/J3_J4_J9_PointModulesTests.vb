@@ -1,7 +1,5 @@
 ' J3, J4, J9: COGO points from multileaders with Z from a surface, points at curve crossings, and
 ' point groups by alignment, each through the module's work behind the licence check.
-Imports System.Globalization
-Imports System.Threading
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
@@ -10,19 +8,6 @@ Imports Autodesk.Civil.DatabaseServices
 Imports Xunit
 
 Public Class J3_J4_J9_PointModulesTests
-
-    ''' <summary>Runs the work with English messages; its result and what it wrote.</summary>
-    Private Shared Function Run(work As Func(Of Boolean)) As (Ok As Boolean, Text As String)
-        Dim old As CultureInfo = Thread.CurrentThread.CurrentUICulture
-        Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")
-        Try
-            Dim ok As Boolean
-            Dim text As String = Output(Sub() ok = work())
-            Return (ok, text)
-        Finally
-            Thread.CurrentThread.CurrentUICulture = old
-        End Try
-    End Function
 
     Private Shared Function NewDrawingWithLayers(ParamArray names As String()) As Document
         Dim doc As Document = NewDrawing()
@@ -78,7 +63,7 @@ Public Class J3_J4_J9_PointModulesTests
         DrawSurfaces(doc)
         Draw(doc, Leader("ML", "Valve 1", 10, 20), Leader("0", "not selected", 50, 50), Leader("ML", "Valve 2", 30, 40))
         Dim m As New AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface With {.SelectionLayers = "ML", .SurfaceName = "dgm", .PointGroupName = "PG"}
-        Assert.True(Run(Function() m.createPointsFromObjects(doc)).Ok)
+        Assert.True(RunInEnglish(Function() m.createPointsFromObjects(doc)).Ok)
         Dim pts As List(Of CogoPoint) = CogoPoints(doc)
         Assert.Equal({"PG (1)", "PG (2)"}, pts.Select(Function(p) p.PointName))
         Assert.Equal({New Point3d(10, 20, 12), New Point3d(30, 40, 15)}, pts.Select(Function(p) p.Location))
@@ -93,17 +78,17 @@ Public Class J3_J4_J9_PointModulesTests
         DrawSurfaces(doc)
         Draw(doc, Leader("ML", "off", 200, 200), Leader("ML", "on", 10, 20))
         Dim m As New AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface With {.SelectionLayers = "TXT", .SurfaceName = "NONE", .PointGroupName = "PG"}
-        Dim r As (Ok As Boolean, Text As String) = Run(Function() m.createPointsFromObjects(doc))
+        Dim r As (Ok As Boolean, Text As String) = RunInEnglish(Function() m.createPointsFromObjects(doc))
         Assert.False(r.Ok)
         Assert.Contains("No (valid) objects found on layer 'TXT'.", r.Text)
         m.SelectionLayers = "ML"
-        r = Run(Function() m.createPointsFromObjects(doc))
+        r = RunInEnglish(Function() m.createPointsFromObjects(doc))
         Assert.False(r.Ok)
         Assert.Contains("No (valid) surface found 'NONE'.", r.Text)
         Assert.Empty(CogoPoints(doc))
         ' Without a name the first surface is taken; the leader off it is reported, the other one still made.
         m.SurfaceName = ""
-        r = Run(Function() m.createPointsFromObjects(doc))
+        r = RunInEnglish(Function() m.createPointsFromObjects(doc))
         Assert.True(r.Ok)
         Assert.Contains("Error evaluating elevation from surface at point (object handle: &h", r.Text)
         Dim pt As CogoPoint = Assert.Single(CogoPoints(doc))
@@ -132,7 +117,7 @@ Public Class J3_J4_J9_PointModulesTests
     Public Sub J4_PointPerCrossingWithTheCrossingCurvesZGroupedByItsLayer()
         Dim doc As Document = PipeDrawing()
         Dim m As New AcScriptObjects__Civil_CreatePointsAtIntersection With {.PipeCurveLayers = "PIPE", .CrossingCurveLayers = "POWER;GAS"}
-        Assert.True(Run(Function() m.createPointsAtIntersections(doc)).Ok)
+        Assert.True(RunInEnglish(Function() m.createPointsAtIntersections(doc)).Ok)
         Dim pts As List(Of CogoPoint) = CogoPoints(doc)
         Assert.Equal({New Point3d(20, 0, 6), New Point3d(55, 0, -3), New Point3d(65, 0, -3)}, pts.Select(Function(p) p.Location))
         Assert.Equal({"POWER", "GAS", "GAS"}, pts.Select(Function(p) p.RawDescription))
@@ -144,11 +129,11 @@ Public Class J3_J4_J9_PointModulesTests
     Public Sub J4_NoCrossingOrNoPipeLeavesNothing()
         Dim doc As Document = PipeDrawing()
         Dim m As New AcScriptObjects__Civil_CreatePointsAtIntersection With {.PipeCurveLayers = "PIPE", .CrossingCurveLayers = "WATER"}
-        Dim r As (Ok As Boolean, Text As String) = Run(Function() m.createPointsAtIntersections(doc))
+        Dim r As (Ok As Boolean, Text As String) = RunInEnglish(Function() m.createPointsAtIntersections(doc))
         Assert.False(r.Ok)
         Assert.Contains("No intersection points found.", r.Text)
         m.PipeCurveLayers = "SEWER"
-        r = Run(Function() m.createPointsAtIntersections(doc))
+        r = RunInEnglish(Function() m.createPointsAtIntersections(doc))
         Assert.False(r.Ok)
         Assert.Contains("No (valid) objects found on layer 'SEWER'.", r.Text)
         Assert.Empty(CogoPoints(doc))
@@ -181,7 +166,7 @@ Public Class J3_J4_J9_PointModulesTests
         AddPoints(doc, "PTS", ("WATER", 10, 0), ("WATER", 20, 0.001), ("WATER", 25, 0.0015), ("WATER", 150, 0))
         AddPoints(doc, "OTHER", ("WATER", 30, 0))
         Dim m As New AcScriptObjects__Civil_C3DPointGroupAddAlignmentName With {.AlignmentLayers = "ALIGN", .C3DPointtLayers = "PTS"}
-        Dim r As (Ok As Boolean, Text As String) = Run(Function() m.addPointsToAlignmentGroups(doc))
+        Dim r As (Ok As Boolean, Text As String) = RunInEnglish(Function() m.addPointsToAlignmentGroups(doc))
         Assert.True(r.Ok)
         Assert.Contains("Points matching to alignments: 2", r.Text)
         Assert.Equal({"WATER_ROAD: 1,2"}, Groups(doc))
@@ -195,7 +180,7 @@ Public Class J3_J4_J9_PointModulesTests
         For Each naming As String In {"Point-RawDescription + Alignment-Name", "Point-Layer + Alignment-Name",
                                       "Point-RawDescription + Alignment-Layer", "Point-Layer + Alignment-Layer"}
             m.C3DPointGroupLayerNaming = naming
-            Assert.True(Run(Function() m.addPointsToAlignmentGroups(doc)).Ok)
+            Assert.True(RunInEnglish(Function() m.addPointsToAlignmentGroups(doc)).Ok)
         Next
         ' An empty raw description leaves the other part alone, without the separator.
         Assert.Equal({"ALIGN: 2", "PTS_ALIGN: 1,2", "PTS_ROAD: 1,2", "ROAD: 2", "WATER_ALIGN: 1", "WATER_ROAD: 1"}, Groups(doc))

@@ -3,7 +3,6 @@
 ' standard input.
 Imports System.Globalization
 Imports System.IO
-Imports System.Threading
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
@@ -38,32 +37,15 @@ Public Class J5_ProfileViewTests
         Return (doc, alignId, viewId)
     End Function
 
-    Private Shared Sub DefineBlock(doc As Document, name As String, ParamArray entities As Entity())
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim btr As New BlockTableRecord With {.Name = name}
-            CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForWrite), BlockTable).Add(btr)
-            tr.AddNewlyCreatedDBObject(btr, True)
-            For Each ent As Entity In entities
-                btr.AppendEntity(ent)
-                tr.AddNewlyCreatedDBObject(ent, True)
-            Next
-            tr.Commit()
-        End Using
-    End Sub
-
     ''' <summary>Runs the module's work in English with the lines typed on standard input; its result and messages.</summary>
     Private Shared Function Run(doc As Document, typed As String, block As String, Optional group As String = "PG") As (Ok As Boolean, Text As String)
         Dim m As New AcScriptObjects__Civil_ProjectObjectsToProfileView With {.SelectPointgroupName = group, .BlockName = block, .FirstAttContent = "Well 7"}
-        Dim ui As CultureInfo = Thread.CurrentThread.CurrentUICulture, oldIn As TextReader = Console.In
-        Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")
+        Dim oldIn As TextReader = Console.In
         Console.SetIn(New StringReader(typed))
         Try
-            Dim ok As Boolean
-            Dim text As String = Output(Sub() ok = m.projectObjectsToProfileView(doc))
-            Return (ok, text)
+            Return RunInEnglish(Function() m.projectObjectsToProfileView(doc))
         Finally
             Console.SetIn(oldIn)
-            Thread.CurrentThread.CurrentUICulture = ui
         End Try
     End Function
 

@@ -26,14 +26,6 @@ Public Class J6_J8_SolidAndSplitTests
         End Using
     End Function
 
-    ''' <summary>The model space entities of the type.</summary>
-    Private Shared Function Drawn(Of T As Entity)(doc As Document) As List(Of T)
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim ms As BlockTableRecord = TORTERIO.TORTERIOAcadConn.getModelSpace(tr, doc.Database, OpenMode.ForRead)
-            Return ms.Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of T).ToList
-        End Using
-    End Function
-
     ''' <summary>The extents as min X, Y, Z and max X, Y, Z, rounded.</summary>
     Private Shared Function Box(ent As Entity) As Double()
         Dim e As Extents3d = ent.GeometricExtents
@@ -49,7 +41,7 @@ Public Class J6_J8_SolidAndSplitTests
         ' Each face is its triangle moved by 2 along the plane's upward unit normal.
         Dim shift As Vector3d = New Vector3d(-0.5, 0, 1).GetNormal * 2.0
         Dim expected = surf.Triangles.Select(Function(t) {t.Vertex1, t.Vertex2, t.Vertex3}.Select(Function(v) v.Location + shift).ToArray).ToList
-        Dim faces As List(Of Face) = Drawn(Of Face)(doc)
+        Dim faces As List(Of Face) = InModelSpace(Of Face)(doc)
         Assert.Equal(4, faces.Count)
         Assert.Equal(expected, faces.Select(Function(f) {f.GetVertexAt(0), f.GetVertexAt(1), f.GetVertexAt(2)}))
 
@@ -57,7 +49,7 @@ Public Class J6_J8_SolidAndSplitTests
         Dim ok As Boolean = True
         Assert.Contains("No source surface found ('NONE').", Output(Sub() ok = m.offsetTriangles(doc)))
         Assert.False(ok)
-        Assert.Equal(4, Drawn(Of Face)(doc).Count)
+        Assert.Equal(4, InModelSpace(Of Face)(doc).Count)
     End Sub
 
     <Fact>
@@ -66,9 +58,9 @@ Public Class J6_J8_SolidAndSplitTests
         MakeSurface(doc, "DGM", "0", Tilted)
         Dim m As New AcScriptObjects__Civil_SurfaceToFaceWithOffset With {.SurfaceSourceName = "DGM", .OffsetDist = 2.0, .CreateSolid = True}
         Assert.True(m.offsetTriangles(doc))
-        Assert.Empty(Drawn(Of Face)(doc))
+        Assert.Empty(InModelSpace(Of Face)(doc))
         ' Triangles extruded along the normal, edge cylinders and vertex spheres of radius 2, in that order.
-        Dim solids As List(Of Solid3d) = Drawn(Of Solid3d)(doc)
+        Dim solids As List(Of Solid3d) = InModelSpace(Of Solid3d)(doc)
         Assert.Equal(3, solids.Count)
         Dim shift As Vector3d = New Vector3d(-0.5, 0, 1).GetNormal * 2.0
         Assert.Equal({Math.Round(shift.X, 9), 0, 10, 10, 10, Math.Round(15 + shift.Z, 9)}, Box(solids(0)))
@@ -83,7 +75,7 @@ Public Class J6_J8_SolidAndSplitTests
         MakeSurface(doc, "DGM", "0", Tilted)
         Dim m As New AcScriptObjects__Civil_extrudeSurfaceToSolid With {.SurfaceNamesToExtrude = "X*;GEO_*", .ExtrudeHeight = 2.0, .PropertySetCreate = True}
         Assert.True(m.extrudeSurfaces(doc))
-        Dim solid As Solid3d = Drawn(Of Solid3d)(doc).Single
+        Dim solid As Solid3d = InModelSpace(Of Solid3d)(doc).Single
         Assert.Equal("B12_3_50", solid.Layer)
         Assert.Equal({0.0, 0, 8, 10, 10, 15}, Box(solid))
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -95,7 +87,7 @@ Public Class J6_J8_SolidAndSplitTests
 
         m.SurfaceNamesToExtrude = "NONE*"
         Assert.True(m.extrudeSurfaces(doc))
-        Assert.Single(Drawn(Of Solid3d)(doc))
+        Assert.Single(InModelSpace(Of Solid3d)(doc))
     End Sub
 
     <Fact>
@@ -116,7 +108,7 @@ Public Class J6_J8_SolidAndSplitTests
         Dim m As New AcScriptObjects__Civil_splitSurfaceByEntities With {.SurfaceNameToSplit = "DGM", .SurfaceNewNamePrefixt = "CUT", .PolygonLayerNameFilter = "P1;P2"}
         Assert.True(m.splitSurface(doc))
 
-        Dim made As List(Of TinSurface) = Drawn(Of TinSurface)(doc).Skip(1).ToList
+        Dim made As List(Of TinSurface) = InModelSpace(Of TinSurface)(doc).Skip(1).ToList
         Assert.Equal({"CUT_DGM_P1", "CUT_DGM_P2", "CUT_DGM_P1_1"}, made.Select(Function(s) s.Name))
         Assert.Equal({"P1", "P2", "P1"}, made.Select(Function(s) s.Layer))
         Assert.All(made, Sub(s) Assert.Equal(style.ObjectId, s.StyleId))
@@ -138,7 +130,7 @@ Public Class J6_J8_SolidAndSplitTests
         Dim ok As Boolean = True
         Assert.Contains("No polygon objects found based on layer-filter.", Output(Sub() ok = m.splitSurface(doc)))
         Assert.False(ok)
-        Assert.Equal(4, Drawn(Of TinSurface)(doc).Count)
+        Assert.Equal(4, InModelSpace(Of TinSurface)(doc).Count)
     End Sub
 
 End Class
