@@ -4,15 +4,14 @@ Imports Autodesk.AutoCAD.DatabaseServices
 
 Namespace Autodesk.Civil.DatabaseServices.Styles
 
-    Public Class SurfaceStyle
-        Inherits DBObject
-        Public Property Name As String
-    End Class
-
     ''' <summary>A named style of the drawing.</summary>
     Public MustInherit Class StyleBase
         Inherits DBObject
         Public Property Name As String
+    End Class
+
+    Public Class SurfaceStyle
+        Inherits StyleBase
     End Class
 
     Public Class ProfileStyle
@@ -25,12 +24,12 @@ Namespace Autodesk.Civil.DatabaseServices.Styles
 
     ''' <summary>The drawing's styles, by kind.</summary>
     Public Class StylesRoot
-        Public ReadOnly Property SurfaceStyles As SurfaceStyleCollection
+        Public ReadOnly Property SurfaceStyles As StyleCollection(Of SurfaceStyle)
         Public ReadOnly Property ProfileStyles As StyleCollection(Of ProfileStyle)
         Public ReadOnly Property LabelSetStyles As LabelSetStylesRoot
 
         Friend Sub New(db As Database)
-            SurfaceStyles = New SurfaceStyleCollection(db)
+            SurfaceStyles = New StyleCollection(Of SurfaceStyle)(db)
             ProfileStyles = New StyleCollection(Of ProfileStyle)(db)
             LabelSetStyles = New LabelSetStylesRoot With {.ProfileLabelSetStyles = New StyleCollection(Of ProfileLabelSetStyle)(db)}
         End Sub
@@ -40,8 +39,10 @@ Namespace Autodesk.Civil.DatabaseServices.Styles
         Public Property ProfileLabelSetStyles As StyleCollection(Of ProfileLabelSetStyle)
     End Class
 
-    ''' <summary>The ids of the drawing's styles of one kind by name, any case; a missing name throws.</summary>
+    ''' <summary>The ids of the drawing's styles of one kind that are not erased, also by name, any case; a missing name throws.</summary>
     Public Class StyleCollection(Of T As StyleBase)
+        Implements IEnumerable(Of ObjectId)
+
         Private ReadOnly pDb As Database
 
         Friend Sub New(db As Database)
@@ -55,20 +56,9 @@ Namespace Autodesk.Civil.DatabaseServices.Styles
                 Return style.ObjectId
             End Get
         End Property
-    End Class
-
-    ''' <summary>The ids of the drawing's surface styles that are not erased.</summary>
-    Public Class SurfaceStyleCollection
-        Implements IEnumerable(Of ObjectId)
-
-        Private ReadOnly pDb As Database
-
-        Friend Sub New(db As Database)
-            pDb = db
-        End Sub
 
         Public Function GetEnumerator() As IEnumerator(Of ObjectId) Implements IEnumerable(Of ObjectId).GetEnumerator
-            Return pDb.Objects.OfType(Of SurfaceStyle).Select(Function(s) s.ObjectId).GetEnumerator
+            Return pDb.Objects.OfType(Of T).Select(Function(s) s.ObjectId).GetEnumerator
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
