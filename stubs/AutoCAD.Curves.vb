@@ -42,12 +42,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property StartParam As Double
-            Get
-                Return 0
-            End Get
-        End Property
-
         Public ReadOnly Property EndParam As Double
             Get
                 Return Chain().Count - 1
@@ -194,9 +188,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Enum Intersect
         OnBothOperands = 0
-        ExtendThis = 1
-        ExtendArgument = 2
-        ExtendBoth = 3
     End Enum
 
     Public Class Line
@@ -239,8 +230,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Enum Poly3dType
         SimplePoly = 0
-        QuadSplinePoly = 1
-        CubicSplinePoly = 2
     End Enum
 
     Public Class PolylineVertex3d

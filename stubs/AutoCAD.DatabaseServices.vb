@@ -8,7 +8,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Enum OpenMode
         ForRead = 0
         ForWrite = 1
-        ForNotify = 2
     End Enum
 
     Public Structure Handle
@@ -469,7 +468,6 @@ Namespace Autodesk.AutoCAD.Colors
 
     Public Enum ColorMethod
         ByLayer = 192
-        ByBlock = 193
         ByColor = 194
         ByAci = 195
     End Enum

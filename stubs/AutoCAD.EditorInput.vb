@@ -24,7 +24,6 @@ End Namespace
 Namespace Autodesk.AutoCAD.EditorInput
 
     Public Enum PromptStatus
-        None = 5000
         OK = 5100
         [Error] = -5001
         Cancel = -5002
@@ -99,10 +98,6 @@ Namespace Autodesk.AutoCAD.EditorInput
 
         Friend Sub New(doc As Document)
             pDoc = doc
-        End Sub
-
-        Public Sub WriteMessage(message As String)
-            Console.Write(message)
         End Sub
 
         ''' <summary>
