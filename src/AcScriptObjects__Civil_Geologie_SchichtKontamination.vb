@@ -398,9 +398,9 @@ Imports System.IO
     Private Function convertOffsetString(Offset As Double) As String
         Dim Result As String = ""
         ' The sign is dropped and two decimals are kept, with at least two integer digits.
-        ' With a dot as the decimal separator, -1.5 and +1.5 both give "01_50", 0.25 gives
-        ' "00_25" and 123.4 gives "123_40".
-        Result = Format(Math.Abs(Offset), "00.00").Replace(".", "_")
+        ' The invariant culture's dot becomes "_" in every language: -1.5 and +1.5 both give
+        ' "01_50", 0.25 gives "00_25" and 123.4 gives "123_40".
+        Result = Math.Abs(Offset).ToString("00.00", Globalization.CultureInfo.InvariantCulture).Replace(".", "_")
         Return Result
     End Function
 

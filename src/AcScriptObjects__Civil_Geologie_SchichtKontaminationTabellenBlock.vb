@@ -478,10 +478,10 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtKontaminationTabellenBlock
 
         Dim lastValue As String = ""
         Dim curValue As String = ""
-        ' The first range always starts at this literal text, whatever the first header depth
-        ' is. All other depths come from Double.ToString, so their decimal separator follows
+        ' The first range always starts at depth 0, whatever the first header depth is. Like
+        ' all other depths, which come from Double.ToString, its decimal separator follows
         ' the current culture.
-        Dim StartDepth As String = "0,0"
+        Dim StartDepth As String = Format(0, "0.0")
         Dim EndDepth As String = ""
 
         For Each col In Columns

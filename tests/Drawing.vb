@@ -48,9 +48,14 @@ Public Module Drawing
 
     ''' <summary>Runs the call in en-US (messages and number formats); its result and what it wrote.</summary>
     Public Function RunInEnglish(f As Func(Of Boolean)) As (Ok As Boolean, Text As String)
+        Return RunIn("en-US", f)
+    End Function
+
+    ''' <summary>Runs the call in the culture (messages and number formats); its result and what it wrote.</summary>
+    Public Function RunIn(culture As String, f As Func(Of Boolean)) As (Ok As Boolean, Text As String)
         Dim ui As CultureInfo = Thread.CurrentThread.CurrentUICulture, cu As CultureInfo = Thread.CurrentThread.CurrentCulture
-        Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")
-        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
+        Thread.CurrentThread.CurrentUICulture = New CultureInfo(culture)
+        Thread.CurrentThread.CurrentCulture = New CultureInfo(culture)
         Try
             Dim ok As Boolean
             Dim text As String = Output(Sub() ok = f())

@@ -128,6 +128,11 @@ Public Class J10_J12_GeologyTests
             Assert.Equal({255, 0, 0}, {CInt(a.Color.Red), a.Color.Green, a.Color.Blue})
             Assert.Equal({0, 128, 255}, {CInt(b.Color.Red), b.Color.Green, b.Color.Blue})
         End Using
+        ' Under de-DE the layers get the same names: "_" for the decimal separator, never ",".
+        Dim docDe As Document = GeologyDrawing()
+        Dim resDe = RunIn("de-DE", Function() m.executeFunction(docDe))
+        Assert.True(resDe.Ok, resDe.Text)
+        Assert.Equal({"UK_A_00_50", "UK_B_01_50", "UK_A_00_50"}, InModelSpace(Of BlockReference)(docDe).Select(Function(b) b.Layer))
     End Sub
 
     <Fact>
@@ -143,8 +148,8 @@ Public Class J10_J12_GeologyTests
         Dim res = RunInEnglish(Function() m.layerContamination(doc))
         Assert.True(res.Ok, res.Text)
         ' The block is 2.5 high: from its top line down to the S04 attribute, so P1's second block sits 2.5 lower.
-        Assert.Equal({"Gelände (100,200,0) S01=P1 S02=0,0 S03=1 S04=A", "Gelände (100,197.5,0) S01=P1 S02=1 S03=2 S04=B",
-                      "Gelände (130,200,0) S01=P2 S02=0,0 S03=0.5 S04=C"}, Blocks(doc))
+        Assert.Equal({"Gelände (100,200,0) S01=P1 S02=0.0 S03=1 S04=A", "Gelände (100,197.5,0) S01=P1 S02=1 S03=2 S04=B",
+                      "Gelände (130,200,0) S01=P2 S02=0.0 S03=0.5 S04=C"}, Blocks(doc))
         ' C has no colour entry: black.
         Assert.Equal({"255,0,0", "0,0,255", "0,0,0"},
                      InModelSpace(Of BlockReference)(doc).Select(Function(b) b.Color.Red & "," & b.Color.Green & "," & b.Color.Blue))
