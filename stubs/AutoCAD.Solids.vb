@@ -30,7 +30,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
-    ''' <summary>A circle, used as an extrusion profile.</summary>
+    ''' <summary>A circle, used as an extrusion profile; the radius must be positive.</summary>
     Public Class Circle
         Inherits Entity
         Public ReadOnly Property Center As Point3d
@@ -38,6 +38,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public ReadOnly Property Radius As Double
 
         Public Sub New(center As Point3d, normal As Vector3d, radius As Double)
+            If radius <= 0 Then Throw New ArgumentException("eInvalidInput")
             Me.Center = center
             Me.Normal = normal.GetNormal
             Me.Radius = radius
@@ -80,8 +81,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End If
         End Sub
 
-        ''' <summary>A sphere centred on the origin.</summary>
+        ''' <summary>A sphere centred on the origin; the radius must be positive.</summary>
         Public Sub CreateSphere(radius As Double)
+            If radius <= 0 Then Throw New ArgumentException("eInvalidInput")
             pBodies = New List(Of Body) From {New Body With {.Corners = {Point3d.Origin}, .Radius = radius}}
         End Sub
 

@@ -93,8 +93,9 @@ Namespace Autodesk.Civil.DatabaseServices
             Return pQuery
         End Function
 
-        ''' <summary>Works out the members: the drawing's points that the query includes.</summary>
+        ''' <summary>Works out the members: the drawing's points that the query includes. The group must be open for write.</summary>
         Public Sub Update()
+            If Not IsWriteEnabled Then Throw New InvalidOperationException("eNotOpenForWrite")
             pNumbers = Database.Civil.CogoPoints.Points.Where(Function(p) pQuery IsNot Nothing AndAlso pQuery.Includes(p)).
                 Select(Function(p) p.PointNumber).OrderBy(Function(n) n).ToArray
         End Sub

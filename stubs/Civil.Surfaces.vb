@@ -1,7 +1,7 @@
 ' Stand-in for Civil 3D's surfaces (Autodesk.Civil.DatabaseServices): a TIN surface keeps its
 ' vertices and breaklines; NetTopologySuite triangulates them (conforming Delaunay, the breaklines
 ' as constraints) into triangles, edges and vertices that know their neighbours.
-' A surface cropped by a polygon triangulates the clipped pieces of its source's triangles instead.
+' A surface cropped by a polygon, or cut by a boundary, triangulates the clipped pieces of its triangles instead.
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports NetTopologySuite.Triangulate
@@ -36,6 +36,12 @@ Namespace Autodesk.Civil.DatabaseServices
         Public ReadOnly Property BreaklinesDefinition As SurfaceDefinitionBreaklines
             Get
                 Return New SurfaceDefinitionBreaklines(Me)
+            End Get
+        End Property
+
+        Public ReadOnly Property BoundariesDefinition As SurfaceDefinitionBoundaries
+            Get
+                Return New SurfaceDefinitionBoundaries(Me)
             End Get
         End Property
 
@@ -121,34 +127,39 @@ Namespace Autodesk.Civil.DatabaseServices
             Return New TinSurfaceTriangleCollection(tris)
         End Function
 
-        ''' <summary>
-        ''' A new surface in the database holding the source's triangles clipped to the polygon in plan.
-        ''' NetTopologySuite nodes the source's triangles with the polygon on a 1e-6 grid; the pieces inside
-        ''' both, at the elevations of their source triangles, are the new surface's triangulated area.
-        ''' </summary>
+        ''' <summary>A new surface in the database holding the source's triangles clipped to the polygon in plan.</summary>
         Public Shared Function CreateByCropping(db As Database, name As String, sourceId As ObjectId, polygon As Point3dCollection) As ObjectId
-            Dim source As TinSurface = CType(sourceId.Database.Find(sourceId), TinSurface)
+            Dim cropped As New TinSurface With {.Name = name}
+            cropped.Crop(CType(sourceId.Database.Find(sourceId), TinSurface).Triangles, polygon)
+            Return db.AddObject(cropped, db.Civil.ModelSpaceId)
+        End Function
+
+        ''' <summary>
+        ''' Makes this surface the triangles clipped to the polygon in plan. NetTopologySuite nodes the
+        ''' triangles with the polygon on a 1e-6 grid; the pieces inside both, at the elevations of their
+        ''' triangles, are the surface's triangulated area.
+        ''' </summary>
+        Friend Sub Crop(triangles As TinSurfaceTriangleCollection, polygon As Point3dCollection)
             Dim gf As New NTS.GeometryFactory
             Dim ring As Func(Of IEnumerable(Of Point3d), NTS.Coordinate()) = Function(pts) pts.Concat({pts.First}).Select(Function(p) New NTS.Coordinate(p.X, p.Y)).ToArray
             Dim area As NTS.Polygon = gf.CreatePolygon(ring(polygon))
             Dim lines As New List(Of NTS.Geometry) From {area.ExteriorRing}
-            lines.AddRange(source.Triangles.Select(Function(t) gf.CreateLineString(ring({t.Vertex1.Location, t.Vertex2.Location, t.Vertex3.Location}))))
+            lines.AddRange(triangles.Select(Function(t) gf.CreateLineString(ring({t.Vertex1.Location, t.Vertex2.Location, t.Vertex3.Location}))))
             Dim polygonizer As New NetTopologySuite.Operation.Polygonize.Polygonizer
             polygonizer.Add(NetTopologySuite.Operation.OverlayNG.UnaryUnionNG.Union(gf.BuildGeometry(lines), New NTS.PrecisionModel(1000000.0)))
-            Dim cropped As New TinSurface With {.Name = name}
+            pPoints.Clear()
             Dim pieces As New List(Of NTS.Geometry)
             For Each piece As NTS.Geometry In polygonizer.GetPolygons
-                Dim t As TinSurfaceTriangle = source.TriangleAt(piece.InteriorPoint.X, piece.InteriorPoint.Y)
+                Dim t As TinSurfaceTriangle = TriangleAt(triangles, piece.InteriorPoint.X, piece.InteriorPoint.Y)
                 If t Is Nothing OrElse Not area.Contains(piece.InteriorPoint) Then Continue For
                 pieces.Add(piece)
                 For Each c As NTS.Coordinate In piece.Coordinates
                     Dim w As Double() = t.Weights(c.X, c.Y)
-                    cropped.AddVertex(New Point3d(c.X, c.Y, w(0) * t.Vertex1.Location.Z + w(1) * t.Vertex2.Location.Z + w(2) * t.Vertex3.Location.Z))
+                    AddVertex(New Point3d(c.X, c.Y, w(0) * t.Vertex1.Location.Z + w(1) * t.Vertex2.Location.Z + w(2) * t.Vertex3.Location.Z))
                 Next
             Next
-            cropped.pPieces = gf.BuildGeometry(pieces)
-            Return db.AddObject(cropped, db.Civil.ModelSpaceId)
-        End Function
+            pPieces = gf.BuildGeometry(pieces)
+        End Sub
 
         ''' <summary>One solid on the layer from the surface down to the depth: every triangle extruded straight down, united.</summary>
         Public Function CreateSolidsAtDepth(depth As Double, layerName As String, color As Integer) As ObjectIdCollection
@@ -162,12 +173,12 @@ Namespace Autodesk.Civil.DatabaseServices
             Return New ObjectIdCollection({Database.AddObject(solid, Database.Civil.ModelSpaceId)})
         End Function
 
-        Private Function TriangleAt(x As Double, y As Double) As TinSurfaceTriangle
-            Return Triangles.FirstOrDefault(Function(t) t.Weights(x, y).All(Function(w) w >= -0.000000001))
+        Private Shared Function TriangleAt(triangles As TinSurfaceTriangleCollection, x As Double, y As Double) As TinSurfaceTriangle
+            Return triangles.FirstOrDefault(Function(t) t.Weights(x, y).All(Function(w) w >= -0.000000001))
         End Function
 
         Public Overrides Function FindElevationAtXY(x As Double, y As Double) As Double
-            Dim t As TinSurfaceTriangle = TriangleAt(x, y)
+            Dim t As TinSurfaceTriangle = TriangleAt(Triangles, x, y)
             If t Is Nothing Then Throw New ArgumentException("The point is not on the surface.")
             Dim w As Double() = t.Weights(x, y)
             Return w(0) * t.Vertex1.Location.Z + w(1) * t.Vertex2.Location.Z + w(2) * t.Vertex3.Location.Z
@@ -175,7 +186,7 @@ Namespace Autodesk.Civil.DatabaseServices
 
         ''' <summary>The kind of feature at XY (here always a triangle), or Nothing off the surface.</summary>
         Public Function IdentifyFeatureTypeAtXY(x As Double, y As Double) As Type
-            Return If(TriangleAt(x, y) Is Nothing, Nothing, GetType(TinSurfaceTriangle))
+            Return If(TriangleAt(Triangles, x, y) Is Nothing, Nothing, GetType(TinSurfaceTriangle))
         End Function
     End Class
 
@@ -192,6 +203,23 @@ Namespace Autodesk.Civil.DatabaseServices
             For Each id As ObjectId In entities
                 pSurface.AddBreakline(CType(id.Database.Find(id), Curve).Chain())
             Next
+        End Sub
+    End Class
+
+    Public Class SurfaceDefinitionBoundaries
+        Private ReadOnly pSurface As TinSurface
+
+        Friend Sub New(surface As TinSurface)
+            pSurface = surface
+        End Sub
+
+        ''' <summary>
+        ''' The boundary cuts the surface's triangles to the polygon in plan, as an outer boundary with
+        ''' non-destructive breaklines does; the other kinds are not held.
+        ''' </summary>
+        Public Sub AddBoundaries(points As Point3dCollection, midOrdinateDistance As Double, boundaryType As SurfaceBoundaryType,
+                                 useNonDestructiveBreakline As Boolean)
+            pSurface.Crop(pSurface.Triangles, points)
         End Sub
     End Class
 
@@ -286,5 +314,13 @@ Namespace Autodesk.Civil.DatabaseServices
             End Get
         End Property
     End Class
+
+End Namespace
+
+Namespace Autodesk.Civil
+
+    Public Enum SurfaceBoundaryType
+        Outer = 0
+    End Enum
 
 End Namespace
