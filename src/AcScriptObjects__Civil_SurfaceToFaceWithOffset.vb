@@ -323,7 +323,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                         'Alternative vorher gesucht
                         Dim mVertingDict As Dictionary(Of String, Solid3d) = New Dictionary(Of String, Solid3d) 'solids for vertices
                         Dim mVerlinDict As Dictionary(Of String, Solid3d) = New Dictionary(Of String, Solid3d) 'solids for lines
-                        ' Holds one solid per triangle. Triangles are keyed by their hash code,
+                        ' Holds one solid per triangle. Triangles are keyed by their running number,
                         ' while edges and vertices use the string keys built by getEdgeKey and
                         ' getVertexKey.
                         Dim mTrigunDict As Dictionary(Of Integer, Solid3d) = New Dictionary(Of Integer, Solid3d) 'solids for triangles
@@ -364,7 +364,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                                     ' face mode would move to.
                                     mSolid.CreateExtrudedSolid(mFace, mVec * pOffsetDist, New SweepOptions())
                                     'store SID to verify union at the end
-                                    mTrigunDict.Add(mTriangle.GetHashCode, mSolid)
+                                    mTrigunDict.Add(mTrigunDict.Count, mSolid)
 
                                     'prepare corrosponding 3D Objects for Union later
 
@@ -589,7 +589,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
     End Function
 
     ''' <summary>
-    ''' Builds a cylinder of radius pOffsetDist from Vertex1 to Vertex2. The circle is placed at
+    ''' Builds a cylinder of radius |pOffsetDist| from Vertex1 to Vertex2. The circle is placed at
     ''' Vertex1 with its normal along the edge and extruded by the edge length. Example: edge
     ''' (0,0,0)-(3,4,0) gives a normal of (0.6,0.8,0), a length of 5 and an extrusion of (3,4,0).
     ''' </summary>
@@ -597,7 +597,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
 
         'get vector of Edge and get normal
         Dim vec As Vector3d = Edge.Vertex1.Location.GetVectorTo(Edge.Vertex2.Location).GetNormal
-        Dim c As New Circle(Edge.Vertex1.Location, vec, pOffsetDist)
+        Dim c As New Circle(Edge.Vertex1.Location, vec, Math.Abs(pOffsetDist))
 
         Dim mSolid3D As New Solid3d
         mSolid3D.CreateExtrudedSolid(c, vec * Edge.Vertex1.Location.DistanceTo(Edge.Vertex2.Location), SweepOpts)
@@ -607,13 +607,13 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
 
 
     ''' <summary>
-    ''' The sphere of radius pOffsetDist is created at the origin and then moved by the vertex
+    ''' The sphere of radius |pOffsetDist| is created at the origin and then moved by the vertex
     ''' position vector, so it ends up centred on the vertex.
     ''' </summary>
     Private Function getSphereByVertex(ByRef Vert As TinSurfaceVertex, ByRef SweepOpts As SweepOptions) As Solid3d
         Dim mSolid3D As New Solid3d
 
-        mSolid3D.CreateSphere(pOffsetDist)
+        mSolid3D.CreateSphere(Math.Abs(pOffsetDist))
         mSolid3D.TransformBy(Matrix3d.Displacement(Vert.Location.GetAsVector))
 
         Return mSolid3D

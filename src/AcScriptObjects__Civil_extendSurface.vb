@@ -395,8 +395,8 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
                                             rayLine.Dispose()
                                         Next
                                         ' The vertex elevation is the mean of all successful rays.
-                                        ' If no ray succeeded, cumElevcntr is 0 and the Double
-                                        ' division gives NaN.
+                                        ' If no ray succeeded, the vertex is left out.
+                                        If cumElevcntr = 0 Then Continue For
                                         Dim vtx As New PolylineVertex3d(New Point3d(pnt.X, pnt.Y, cumElev / cumElevcntr))
                                         plne3d.AppendVertex(vtx)
                                         AcadTrans.AddNewlyCreatedDBObject(vtx, True)
@@ -528,7 +528,7 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
             pntA = Curve.GetPointAtParameter(SegIndex)
             pntB = Curve.GetPointAtParameter(SegIndex + 1)
         Else
-            pntA = Curve.GetPointAtParameter(SegIndex)
+            pntA = Curve.GetPointAtParameter(Curve.EndParam)
             pntB = Curve.GetPointAtParameter(0)
         End If
         Dim linex As New Line(pntA, pntB)

@@ -272,12 +272,12 @@ Imports System.Xml.Serialization
                                                 ' fractional parts of the bottom height, negated.
                                                 ' For example, with parts "12" and "50" the bottom
                                                 ' height is -12.50. If either part is not numeric,
-                                                ' Double.Parse throws, and the whole run falls into
-                                                ' the Catch without a commit.
-                                                Dim strEG As Double = (-1 *
-                                                               Double.Parse(TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(strEbeneName, 2, "_") & "." &
+                                                ' the solid gets no property set.
+                                                Dim strEG As Double
+                                                If Not Double.TryParse(TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(strEbeneName, 2, "_") & "." &
                                                                             TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(strEbeneName, 3, "_"),
-                                                                            Globalization.CultureInfo.InvariantCulture))
+                                                                            Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, strEG) Then Continue For
+                                                strEG = -1 * strEG
                                                 ' The top height is the bottom plus the extrusion
                                                 ' height, e.g. -12.5 + 3.0 = -9.5. A negative
                                                 ' extrusion height puts the top below the bottom.

@@ -297,6 +297,7 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
                     End If
 
                     Dim DGMtriCrop As New Dictionary(Of String, List(Of myTriangle))
+                    Dim DGMpolygons As New Dictionary(Of String, Point3dCollection)
                     If bReturn Then
                         For Each objID As ObjectId In BreakAtNodeObjIDs
                             ' Erased or invalid ids are passed over silently.
@@ -327,6 +328,7 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
                                     Loop
 
                                     DGMtriCrop.Add(str2check, triListNEW)
+                                    DGMpolygons.Add(str2check, stretchPoints)
                                 End If
                             End If
                         Next
@@ -360,9 +362,10 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
                                 If Not vertexList.Contains(TriG.Vertex3) Then vertexList.Add(TriG.Vertex3)
                             Next
 
-                            ' Only the points are carried over. Rebuild triangulates them anew on
-                            ' the new surface.
+                            ' The points are carried over and the polygon becomes the outer
+                            ' boundary, so Rebuild triangulates them anew inside the polygon only.
                             DGMnew.AddVertices(vertexList)
+                            DGMnew.BoundariesDefinition.AddBoundaries(DGMpolygons(kvp.Key), 0.1, SurfaceBoundaryType.Outer, True)
                             DGMnew.Rebuild()
                         Next
                     End If

@@ -1,10 +1,12 @@
-' Test helpers: a fresh active drawing, drawing and defining blocks in it, its model space, and the
+' Test helpers: a fresh active drawing, drawing surfaces and defining blocks in it, its model space, and the
 ' console output of a call.
 Imports System.Globalization
 Imports System.IO
 Imports System.Threading
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.Civil.DatabaseServices
 
 ' The active drawing and the console are shared by all tests: run them one at a time.
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
@@ -31,6 +33,17 @@ Public Module Drawing
             tr.Commit()
         End Using
         Return ids.ToArray
+    End Function
+
+    ''' <summary>Draws a TIN surface from the points, committed.</summary>
+    Public Function MakeSurface(doc As Document, name As String, layer As String, points As Point3d()) As TinSurface
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+            Dim surf As TinSurface = tr.GetObject(TinSurface.Create(doc.Database, name), OpenMode.ForWrite)
+            surf.Layer = layer
+            surf.AddVertices(New Point3dCollection(points))
+            tr.Commit()
+            Return surf
+        End Using
     End Function
 
     ''' <summary>Runs the action and returns what it wrote to the console.</summary>

@@ -126,6 +126,20 @@ Public Class J1_J2_SurfaceModulesTests
     End Sub
 
     <Fact>
+    Public Sub J2_CornersWhoseSamplesLeaveTheSurfaceGetNoVertex()
+        ' On the thin end of this strip the samples past the corners fall off the surface.
+        Dim doc As Document = NewDrawing()
+        MakeSurface(doc, "DGM01", "0", {New Point3d(0, 0, 10), New Point3d(10, 0, 15), New Point3d(10, 1, 15), New Point3d(0, 0.02, 10)})
+        Dim m As New AcScriptObjects__Civil_extendSurface With {.ExtendDistance = 1.0}
+        Dim ok As Boolean = False
+        Output(Sub() ok = m.extendSurface(doc))
+        Assert.True(ok)
+        Dim extended As List(Of Point3d) = Vertices(InModelSpace(Of Polyline3d)(doc)(1))
+        Assert.Equal(2, extended.Count)
+        Assert.All(extended, Sub(p) Assert.Equal(10 + 0.5 * p.X, p.Z, 6))
+    End Sub
+
+    <Fact>
     Public Sub J2_UnknownSurfaceIsReportedAndNothingIsDrawn()
         Dim doc As Document = PlaneSurface()
         Dim m As New AcScriptObjects__Civil_extendSurface With {.SurfaceName = "DGM02"}

@@ -15,17 +15,6 @@ Public Class J6_J8_SolidAndSplitTests
     Private Shared ReadOnly Tilted As Point3d() = {New Point3d(0, 0, 10), New Point3d(10, 0, 15), New Point3d(10, 10, 15),
                                                    New Point3d(0, 10, 10), New Point3d(5, 5, 12.5)}
 
-    ''' <summary>Draws a TIN surface from the points, committed.</summary>
-    Private Shared Function MakeSurface(doc As Document, name As String, layer As String, points As Point3d()) As TinSurface
-        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
-            Dim surf As TinSurface = tr.GetObject(TinSurface.Create(doc.Database, name), OpenMode.ForWrite)
-            surf.Layer = layer
-            surf.AddVertices(New Point3dCollection(points))
-            tr.Commit()
-            Return surf
-        End Using
-    End Function
-
     ''' <summary>The extents as min X, Y, Z and max X, Y, Z, rounded.</summary>
     Private Shared Function Box(ent As Entity) As Double()
         Dim e As Extents3d = ent.GeometricExtents
@@ -66,6 +55,15 @@ Public Class J6_J8_SolidAndSplitTests
         Assert.Equal({Math.Round(shift.X, 9), 0, 10, 10, 10, Math.Round(15 + shift.Z, 9)}, Box(solids(0)))
         Assert.Equal({-2.0, -2, 8, 12, 12, 17}, Box(solids(1)))
         Assert.Equal({-2.0, -2, 8, 12, 12, 17}, Box(solids(2)))
+
+        ' A negative offset extrudes the triangles the other way; cylinders and spheres keep radius 2.
+        doc = NewDrawing()
+        MakeSurface(doc, "DGM", "0", Tilted)
+        m.OffsetDist = -2.0
+        Assert.True(m.offsetTriangles(doc))
+        solids = InModelSpace(Of Solid3d)(doc)
+        Assert.Equal({0.0, 0, Math.Round(10 - shift.Z, 9), Math.Round(10 - shift.X, 9), 10, 15}, Box(solids(0)))
+        Assert.Equal({-2.0, -2, 8, 12, 12, 17}, Box(solids(2)))
     End Sub
 
     <Fact>
@@ -73,9 +71,12 @@ Public Class J6_J8_SolidAndSplitTests
         Dim doc As Document = NewDrawing()
         MakeSurface(doc, "GEO_B12", "B12_3_50", Tilted)
         MakeSurface(doc, "DGM", "0", Tilted)
+        MakeSurface(doc, "GEO_0", "0", Tilted)
         Dim m As New AcScriptObjects__Civil_extrudeSurfaceToSolid With {.SurfaceNamesToExtrude = "X*;GEO_*", .ExtrudeHeight = 2.0, .PropertySetCreate = True}
         Assert.True(m.extrudeSurfaces(doc))
-        Dim solid As Solid3d = InModelSpace(Of Solid3d)(doc).Single
+        ' A layer name that carries no depths gives a solid without property set.
+        Dim solid As Solid3d = InModelSpace(Of Solid3d)(doc)(0)
+        Assert.Empty(PropertyDataServices.GetPropertySets(InModelSpace(Of Solid3d)(doc)(1)))
         Assert.Equal("B12_3_50", solid.Layer)
         Assert.Equal({0.0, 0, 8, 10, 10, 15}, Box(solid))
         Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
@@ -87,7 +88,7 @@ Public Class J6_J8_SolidAndSplitTests
 
         m.SurfaceNamesToExtrude = "NONE*"
         Assert.True(m.extrudeSurfaces(doc))
-        Assert.Single(InModelSpace(Of Solid3d)(doc))
+        Assert.Equal(2, InModelSpace(Of Solid3d)(doc).Count)
     End Sub
 
     <Fact>
@@ -122,8 +123,7 @@ Public Class J6_J8_SolidAndSplitTests
                                     Assert.InRange(p.Y, b(1) - 0.000000001, b(3) + 0.000000001)
                                     Assert.Equal(10 + 0.5 * p.X, p.Z, 9)
                                 End Sub)
-            Dim area As Double = made(i).Triangles.Sum(Function(t) t.Vertex1.Location.GetVectorTo(t.Vertex2.Location).CrossProduct(t.Vertex1.Location.GetVectorTo(t.Vertex3.Location)).Z / 2)
-            Assert.Equal((b(2) - b(0)) * (b(3) - b(1)), area, 9)
+            Assert.Equal((b(2) - b(0)) * (b(3) - b(1)), Area(made(i)), 9)
         Next
 
         m.PolygonLayerNameFilter = "R*"
@@ -131,6 +131,20 @@ Public Class J6_J8_SolidAndSplitTests
         Assert.Contains("No polygon objects found based on layer-filter.", Output(Sub() ok = m.splitSurface(doc)))
         Assert.False(ok)
         Assert.Equal(4, InModelSpace(Of TinSurface)(doc).Count)
+
+        ' An L-shaped polygon: its notch stays out of the new surface.
+        Draw(doc, New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(1, 1, 0), New Point3d(5, 1, 0), New Point3d(5, 3, 0),
+                                                                               New Point3d(3, 3, 0), New Point3d(3, 5, 0), New Point3d(1, 5, 0)}), True) With {.Layer = "L"})
+        m.PolygonLayerNameFilter = "L"
+        Assert.True(m.splitSurface(doc))
+        Dim cut As TinSurface = InModelSpace(Of TinSurface)(doc).Last
+        Assert.Equal("CUT_DGM_L", cut.Name)
+        Assert.Equal(12.0, Area(cut), 9)
     End Sub
+
+    ''' <summary>The surface's area in plan.</summary>
+    Private Shared Function Area(s As TinSurface) As Double
+        Return s.Triangles.Sum(Function(t) t.Vertex1.Location.GetVectorTo(t.Vertex2.Location).CrossProduct(t.Vertex1.Location.GetVectorTo(t.Vertex3.Location)).Z / 2)
+    End Function
 
 End Class
