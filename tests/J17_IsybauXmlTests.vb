@@ -73,6 +73,7 @@ Public Class J17_IsybauXmlTests
         Dim rohr As ISYBAU_02.Rohrleitung = d.Datenkollektive.Zustandsdatenkollektiv.InspizierteAbwassertechnischeAnlage(0).OptischeInspektion.Rohrleitung
         Return {d.Version, anlage.Objektbezeichnung, anlage.Kante.KnotenZulauf, anlage.Kante.Laenge, anlage.Kante.Profil.Profilhoehe,
                 anlage.Kante.Start.Rechtswert, rohr.RGrunddaten.KnotenZulauf,
+                String.Join("|", anlage.Geometrie.Geometriedaten.Kanten.Kante.Select(Function(k) k.KnotenZulauf)),
                 String.Join("|", rohr.Inspektionsdaten.RZustand.Select(Function(r) r.Station & " " & r.InspektionsKode)),
                 rohr.Inspektionsdaten.RZustand(1).Klassifizierung.MaxSZeAuto}
     End Function
@@ -80,7 +81,7 @@ Public Class J17_IsybauXmlTests
     <Fact>
     Public Sub Isybau02ClassesReadAndWriteBackASecondDocument()
         Dim first As ISYBAU_02.Identifikation = Read(Of ISYBAU_02.Identifikation)(Doc.Replace("H100", "H200").Replace("42.75", "18.30"))
-        Dim expected As String() = {"2013-07", "H200", "S10", "18.30", "300", "3548123.10", "S10", "0.00 BCD|12.40 BAB", "3"}
+        Dim expected As String() = {"2013-07", "H200", "S10", "18.30", "300", "3548123.10", "S10", "S10|S11", "0.00 BCD|12.40 BAB", "3"}
         Assert.Equal(expected, Isybau02Values(first))
         Assert.Equal(expected, Isybau02Values(Read(Of ISYBAU_02.Identifikation)(Write(first))))
     End Sub

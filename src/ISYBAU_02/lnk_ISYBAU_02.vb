@@ -187,10 +187,10 @@ Namespace ISYBAU_02
     Public Class Kanten
 
         ''' <summary>
-        ''' This holds a single Kante rather than a list.
+        ''' XmlElement on a list reads and writes each Kante as a direct child of Kanten.
         ''' </summary>
         <XmlElement(ElementName:="Kante", Namespace:="http://www.ofd-hannover.la/Identifikation")>
-        Public Property Kante As Kante
+        Public Property Kante As List(Of Kante)
 
     End Class
 
