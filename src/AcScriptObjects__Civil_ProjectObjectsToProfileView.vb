@@ -316,9 +316,9 @@ Public Class AcScriptObjects__Civil_ProjectObjectsToProfileView : Inherits CBoxB
                                 Dim Profile As Autodesk.Civil.DatabaseServices.Profile = TrAct.GetObject(NewProfileID, OpenMode.ForWrite)
 
                                 If Not CogoPntCollect Is Nothing AndAlso CogoPntCollect.Contains(pSelectPointgroupName) Then
-                                    Dim CogoPntGroup As PointGroup = TrAct.GetObject(CogoPntCollect(pSelectPointgroupName), OpenMode.ForRead)
-                                    ' The group is refreshed so that GetPointNumbers reflects its
-                                    ' current members.
+                                    Dim CogoPntGroup As PointGroup = TrAct.GetObject(CogoPntCollect(pSelectPointgroupName), OpenMode.ForWrite)
+                                    ' The group is opened for write and refreshed so that
+                                    ' GetPointNumbers reflects its current members.
                                     CogoPntGroup.Update()
 
                                     ' An empty group is reported and turns ResOK False, which also
