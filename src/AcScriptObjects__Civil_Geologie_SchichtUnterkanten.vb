@@ -704,10 +704,11 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
         ' call added no rows.
         Dim tErrorRowsAmout As Integer = ErrorRows.Count
 
-        ' The description is read from the layer header row, in the column to the left of the
-        ' lower-edge column. If that cell is empty, the whole column is skipped with a single
-        ' message.
-        Dim tdescriptionObj As Object = tExcelWorkSheetValues.GetValue(RowLayerHeader, ColumnNumber - 1)
+        ' The description is read from the layer header row, in the lower-edge column or else in
+        ' the column to its left, as the filter does. If both cells are empty, the whole column is
+        ' skipped with a single message.
+        Dim tdescriptionObj As Object = tExcelWorkSheetValues.GetValue(RowLayerHeader, ColumnNumber)
+        If IsNothing(tdescriptionObj) = True Then tdescriptionObj = tExcelWorkSheetValues.GetValue(RowLayerHeader, ColumnNumber - 1)
         Dim tLayerDescription As String = ""
         If IsNothing(tdescriptionObj) = False Then
             tLayerDescription = tdescriptionObj.ToString

@@ -103,6 +103,16 @@ Public Class J10_J12_GeologyTests
         Assert.Equal(2, squares.Count)
         AssertSquare(squares(0), "UK_Sand", New Point3d(100, 200, 48), 10)
         AssertSquare(squares(1), "UK_Sand", New Point3d(130, 200, 49.5), 10)
+
+        ' A description written right above the lower-edge column names that column's layer.
+        Dim doc2 As Document = GeologyDrawing()
+        Dim m2 = LowerEdgeModule(Workbook(("Punkte", New Object(,) {
+            {Nothing, Nothing, Nothing, Nothing, "Ton", "Sand"},
+            {Nothing, Nothing, Nothing, Nothing, "OK", "UK"},
+            {"P1", 100, 200, 50, 49, 48}})))
+        res = RunInEnglish(Function() m2.layerLowerEdge(doc2))
+        Assert.True(res.Ok, res.Text)
+        Assert.Equal({"Gelände (100,200,50) BEZ=P1 HOEHE=50", "UK_Sand (100,200,48) BEZ=Sand HOEHE=48"}, Blocks(doc2))
     End Sub
 
     <Fact>
