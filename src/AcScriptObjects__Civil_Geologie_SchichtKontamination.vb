@@ -186,7 +186,7 @@ Imports System.IO
                         Result = False
                     End If
 
-                    Dim ExcelFile As ExcelPackage = New ExcelPackage(New FileInfo(Me.ExcelFilePath))
+                    Using ExcelFile As ExcelPackage = New ExcelPackage(New FileInfo(Me.ExcelFilePath))
                     Dim SamplePoints As List(Of AcScriptObjects__Civil_Geologie_SchichtUnterkanten.ExcelSchichtTestPunkt) = AcScriptObjects__Civil_Geologie_SchichtUnterkanten.getSamplePoints(ExcelFile, Me.ExcelSheetName, Me.FirstColumn)
 
                     If SamplePoints.Count > 0 Then
@@ -273,6 +273,7 @@ Imports System.IO
                             TORTERIOMessaging.MessageAdd2("Could not find valid values in the Excel file.", , TORTERIOMessaging.MsgTypes.Err)
                         End If
                     End If
+                    End Using
 
                     ' Commit happens only while Result is still True. A missing block
                     ' definition, or any exception raised in the loop, leaves the transaction

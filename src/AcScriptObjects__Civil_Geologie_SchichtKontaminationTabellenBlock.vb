@@ -247,7 +247,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtKontaminationTabellenBlock
 
 
                 '   Open and read the excel file
-                Dim ExcelFile As ExcelPackage = New ExcelPackage(New System.IO.FileInfo(ExcelFilePath))
+                Using ExcelFile As ExcelPackage = New ExcelPackage(New System.IO.FileInfo(ExcelFilePath))
                 ' Each sample carries its own sheet row, and its contamination cells are read
                 ' from that row under the depth headers.
                 Dim samples As List(Of AcScriptObjects__Civil_Geologie_SchichtUnterkanten.ExcelSchichtTestPunkt) = AcScriptObjects__Civil_Geologie_SchichtUnterkanten.getSamplePoints(ExcelFile, ExcelSheetName, FirstColumn)
@@ -313,6 +313,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtKontaminationTabellenBlock
                         TORTERIOMessaging.MessageAdd2("Could not find valid values in the Excel file.", Nothing, TORTERIOMessaging.MsgTypes.Critical_STOPP, False, Nothing)
                     End If
                 End If
+                End Using
 
                 '   commit databast transaction
                 If bReturn = True Then tr.Commit()

@@ -465,7 +465,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
                 End If
 
                 ' Load Excel And worksheet
-                Dim tExcelPck As ExcelPackage = New ExcelPackage(New FileInfo(ExcelFilePath))
+                Using tExcelPck As ExcelPackage = New ExcelPackage(New FileInfo(ExcelFilePath))
                 Dim tSamplePoints As List(Of ExcelSchichtTestPunkt) = getSamplePoints(tExcelPck, ExcelSheetName,
                                                                         FirstColumn)
                 If tSamplePoints.Count > 0 Then
@@ -507,6 +507,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
                         TORTERIOMessaging.MessageAdd2("Could not find valid values in the Excel file.")
                     End If
                 End If
+                End Using
                 ' Without Commit, disposing the transaction in Finally discards every block and
                 ' square inserted in this run. Once tBoolReturn is False, the drawing is therefore
                 ' left unchanged.
@@ -631,7 +632,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
                                 ' "Sand*,Kies;Ton" becomes the three entries "Sand*", "Kies" and
                                 ' "Ton". The description from the row above is checked against
                                 ' them with isStringPartOfList.
-                                tFilterPassed = isStringPartOfList(tLayerDesc, ColumnFilter.Replace(",", ";").Split(";"c))
+                                tFilterPassed = tFilterPassed AndAlso isStringPartOfList(tLayerDesc, ColumnFilter.Replace(",", ";").Split(";"c))
                             End If
                             If tFilterPassed = True Then
                                 tList_ColNum.Add(tColNum)
@@ -797,7 +798,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
             If IsNothing(tBlkRefDBO) = False AndAlso tBlkRefDBO.IsErased = False Then
                 tBoolreturn = tBlkRefDBO.AttributeCollection.BlockRefSetAttValue(TrAct, pAttNameLabel, AttrValName, False, False)
                 ' The height is written with the current culture's number format.
-                tBoolreturn = tBlkRefDBO.AttributeCollection.BlockRefSetAttValue(TrAct, pAttNameHeight, AttrValHeight.ToString, False, False)
+                tBoolreturn = tBlkRefDBO.AttributeCollection.BlockRefSetAttValue(TrAct, pAttNameHeight, AttrValHeight.ToString, False, False) And tBoolreturn
             Else
                 tBoolreturn = False
                 If LanguageCodeShort.ToUpper.StartsWith("DE") = True Then

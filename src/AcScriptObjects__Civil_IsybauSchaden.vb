@@ -225,13 +225,12 @@ Public Class AcScriptObjects__Civil_IsybauSchaden
     End Function
 
     Friend Function readFile() As Boolean
-        Dim mreader As TextReader
-        mreader = New StreamReader(pFileName)
+        Using mreader As TextReader = New StreamReader(pFileName)
 
         Dim x As XmlSerializer
         x = New XmlSerializer(GetType(ISYBAU_02.Identifikation))
         Dim myObject As ISYBAU_02.Identifikation = x.Deserialize(mreader)
-        mreader.Close()
+        End Using
 
     End Function
 
