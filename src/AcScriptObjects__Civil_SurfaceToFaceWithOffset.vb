@@ -363,6 +363,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                                     ' slab is |pOffsetDist| thick and lies on the same side that
                                     ' face mode would move to.
                                     mSolid.CreateExtrudedSolid(mFace, mVec * pOffsetDist, New SweepOptions())
+                                    mFace.Dispose()
                                     'store SID to verify union at the end
                                     mTrigunDict.Add(mTrigunDict.Count, mSolid)
 
@@ -459,17 +460,19 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                                     mActTrans.AddNewlyCreatedDBObject(mSldClone, True)
                                     ' Rolls the sum back to its state before this union, so one
                                     ' failed part does not stop the others from merging.
+                                    mSumSolid1.Dispose()
                                     mSumSolid1 = mSldNewClone
 
                                     'failed
                                     mUnionCountError = mUnionCountError + 1
                                 End Try
+                                mSolid3D.Dispose()
 
                                 mPr.MeterProgress()
                             Next
 
                             'populate ModelSpace
-                            If mSumSolid1 IsNot Nothing Then
+                            If pCreateSolid Then
                                 ' Triangles, edges and vertices end up as three separate solids in
                                 ' model space and are never united with each other.
                                 mBlockRec.AppendEntity(mSumSolid1)
@@ -494,14 +497,16 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                                     mSldClone.ColorIndex = 1
                                     mBlockRec.AppendEntity(mSldClone)
                                     mActTrans.AddNewlyCreatedDBObject(mSldClone, True)
+                                    mSumSolid2.Dispose()
                                     mSumSolid2 = mSldNewClone
                                 End Try
+                                mSolid3D.Dispose()
 
                                 mPr.MeterProgress()
                             Next
 
                             'populate ModelSpace
-                            If mSumSolid2 IsNot Nothing Then
+                            If pCreateSolid Then
                                 mBlockRec.AppendEntity(mSumSolid2)
                                 mActTrans.AddNewlyCreatedDBObject(mSumSolid2, True)
                             End If
@@ -523,14 +528,16 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                                     mSldClone.ColorIndex = 1
                                     mBlockRec.AppendEntity(mSldClone)
                                     mActTrans.AddNewlyCreatedDBObject(mSldClone, True)
+                                    mSumSolid3.Dispose()
                                     mSumSolid3 = mSldNewClone
                                 End Try
+                                mSolid3D.Dispose()
 
                                 mPr.MeterProgress()
                             Next
 
                             'populate ModelSpace
-                            If mSumSolid3 IsNot Nothing Then
+                            If pCreateSolid Then
                                 mBlockRec.AppendEntity(mSumSolid3)
                                 mActTrans.AddNewlyCreatedDBObject(mSumSolid3, True)
                             End If
@@ -601,6 +608,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
 
         Dim mSolid3D As New Solid3d
         mSolid3D.CreateExtrudedSolid(c, vec * Edge.Vertex1.Location.DistanceTo(Edge.Vertex2.Location), SweepOpts)
+        c.Dispose()
 
         Return mSolid3D
     End Function

@@ -300,6 +300,9 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
                                 Else
                                     inOutFactor = -1.0 'inside
                                 End If
+                                For Each trial As DBObject In offsetOutside
+                                    trial.Dispose()
+                                Next
                                 offsetOutside = crv.GetOffsetCurves(pExtendDistance * inOutFactor)
                                 ' Each offset curve is kept in model space as drawn. A separate 3D
                                 ' polyline carries the extrapolated elevations at that curve's
@@ -348,14 +351,20 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
                                             If lineIO.Length <= pExtendDistance * 1.1 Then
                                                 cntr += 1
                                                 newPtns.Add(lineIO)
+                                            Else
+                                                lineIO.Dispose()
                                             End If
                                             If lineO.Length <= pExtendDistance * 1.1 Then
                                                 cntr += 1
                                                 newPtns.Add(lineO)
+                                            Else
+                                                lineO.Dispose()
                                             End If
                                             If lineIU.Length <= pExtendDistance * 1.1 Then
                                                 cntr += 1
                                                 newPtns.Add(lineIU)
+                                            Else
+                                                lineIU.Dispose()
                                             End If
                                         End If
 
@@ -402,6 +411,8 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
                                         AcadTrans.AddNewlyCreatedDBObject(vtx, True)
                                     Next
                                 Next
+                                crv.Dispose()
+                                p.Dispose()
                             Next
                         End If
 

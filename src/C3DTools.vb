@@ -424,8 +424,8 @@ Public Class C3DTools
                                                          ByVal LayerType As String,
                                                          ByVal LayerTopElevDelta As Double,
                                                          ByVal LayerBottomElevDelta As Double) As Boolean
-            ' Returns False only when an exception escapes. If the definition or the matching
-            ' property set is missing, nothing is written and True is still returned.
+            ' Returns False when an exception escapes or the definition is missing. If the
+            ' matching property set is missing, nothing is written and True is still returned.
             Dim FunctionReturnValue As Boolean = True
             Try
                 'Create the required property set on entities, add it if not already done
@@ -460,6 +460,8 @@ Public Class C3DTools
                         ' negative thickness.
                         setPropValue(curProcessedPropSet, "LAYER_THICKNESS", LayerTopElevDelta - LayerBottomElevDelta)
                     End If
+                Else
+                    FunctionReturnValue = False
                 End If
             Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd2("Unknown assigning properties to entity", ex, TORTERIOMessaging.MsgTypes.Err, False, Nothing)
@@ -531,7 +533,7 @@ Public Class C3DTools
                 End If
             Catch ex As System.Exception
                 ' On failure Nothing is returned, and addPropertiesToGeom_3PGEO then writes
-                ' nothing to the entity.
+                ' nothing to the entity and returns False.
                 TORTERIOMessaging.MessageAdd2("Unknown error creating PropertySet: 'GeologicalLayer'.", ex, TORTERIOMessaging.MsgTypes.Err, False, Nothing)
                 createPropertySet_3PGEO = Nothing
             End Try
