@@ -74,8 +74,8 @@ Public Class J6_J8_SolidAndSplitTests
         MakeSurface(doc, "GEO_0", "0", Tilted)
         Dim m As New AcScriptObjects__Civil_extrudeSurfaceToSolid With {.SurfaceNamesToExtrude = "X*;GEO_*", .ExtrudeHeight = 2.0, .PropertySetCreate = True}
         Assert.True(m.extrudeSurfaces(doc))
-        ' A layer name that carries no depths gives a solid without property set.
         Dim solid As Solid3d = InModelSpace(Of Solid3d)(doc)(0)
+        ' A layer name that carries no depths gives a solid without property set.
         Assert.Empty(PropertyDataServices.GetPropertySets(InModelSpace(Of Solid3d)(doc)(1)))
         Assert.Equal("B12_3_50", solid.Layer)
         Assert.Equal({0.0, 0, 8, 10, 10, 15}, Box(solid))
