@@ -1,4 +1,4 @@
-' J0: the module catalogue in DE and EN, and the licence check through executeFunction.
+' The module catalogue in DE and EN, and the licence check through executeFunction.
 Imports System.Globalization
 Imports System.Threading
 Imports Xunit

@@ -1,4 +1,4 @@
-' J10-J12: geology from Excel. Lower edges (SchichtUnterkanten.layerLowerEdge), contamination
+' Geology from Excel. Lower edges (SchichtUnterkanten.layerLowerEdge), contamination
 ' (SchichtKontamination.executeFunction, which has no licence check) and contamination table blocks
 ' (SchichtKontaminationTabellenBlock.layerContamination). Each test writes its .xlsx with EPPlus.
 Imports System.IO
@@ -9,7 +9,7 @@ Imports OfficeOpenXml
 Imports TORTERIO.TORTERIOAcadConn
 Imports Xunit
 
-Public Class J10_J12_GeologyTests
+Public Class GeologyTests
     Implements IDisposable
 
     Private ReadOnly pDir As String = Path.Combine(Path.GetTempPath, "geo_" & Guid.NewGuid.ToString("N"))
@@ -91,7 +91,7 @@ Public Class J10_J12_GeologyTests
     End Function
 
     <Fact>
-    Public Sub J10_LowerEdgesGiveBaseBlocksAndLowerEdgeBlocksWithTurnedSquares()
+    Public Sub LowerEdgesGiveBaseBlocksAndLowerEdgeBlocksWithTurnedSquares()
         Dim doc As Document = GeologyDrawing()
         Dim m = LowerEdgeModule(LowerEdgeSheet())
         Dim res = RunInEnglish(Function() m.layerLowerEdge(doc))
@@ -116,7 +116,7 @@ Public Class J10_J12_GeologyTests
     End Sub
 
     <Fact>
-    Public Sub J11_ContaminationGivesABlockAndSquarePerDepthCellOnColouredLayers()
+    Public Sub ContaminationGivesABlockAndSquarePerDepthCellOnColouredLayers()
         Dim doc As Document = GeologyDrawing()
         Dim file As String = Workbook(
             ("Daten", New Object(,) {{Nothing, Nothing, Nothing, Nothing, -0.5, -1.5},
@@ -146,7 +146,7 @@ Public Class J10_J12_GeologyTests
     End Sub
 
     <Fact>
-    Public Sub J12_TableBlocksPerRangeAreStackedByHeightAndColoured()
+    Public Sub TableBlocksPerRangeAreStackedByHeightAndColoured()
         Dim doc As Document = GeologyDrawing()
         Dim file As String = Workbook(
             ("Daten", New Object(,) {{Nothing, Nothing, Nothing, Nothing, 0.5, 1.0, 1.5, 2.0},

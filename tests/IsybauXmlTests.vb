@@ -1,9 +1,9 @@
-' J17: ISYBAU documents read and written through the root xsd classes and the ISYBAU_02 classes.
+' ISYBAU documents read and written through the root xsd classes and the ISYBAU_02 classes.
 Imports System.IO
 Imports System.Xml.Serialization
 Imports Xunit
 
-Public Class J17_IsybauXmlTests
+Public Class IsybauXmlTests
 
     Friend Const Ns As String = "http://www.ofd-hannover.la/Identifikation"
 

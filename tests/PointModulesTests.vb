@@ -1,4 +1,4 @@
-' J3, J4, J9: COGO points from multileaders with Z from a surface, points at curve crossings, and
+' COGO points from multileaders with Z from a surface, points at curve crossings, and
 ' point groups by alignment, each through the module's work behind the licence check.
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
@@ -7,7 +7,7 @@ Imports Autodesk.Civil.ApplicationServices
 Imports Autodesk.Civil.DatabaseServices
 Imports Xunit
 
-Public Class J3_J4_J9_PointModulesTests
+Public Class PointModulesTests
 
     Private Shared Function NewDrawingWithLayers(ParamArray names As String()) As Document
         Dim doc As Document = NewDrawing()
@@ -37,7 +37,7 @@ Public Class J3_J4_J9_PointModulesTests
         End Using
     End Function
 
-    ' ---- J3 ----
+    ' ---- C3DPoint_FromObject_ZfromSurface ----
 
     ''' <summary>Surface "Other", flat at 50, then "DGM", the plane z = 10 + 0.1 x + 0.05 y, both over 0..100.</summary>
     Private Shared Sub DrawSurfaces(doc As Document)
@@ -58,7 +58,7 @@ Public Class J3_J4_J9_PointModulesTests
     End Function
 
     <Fact>
-    Public Sub J3_LeadersBecomeNamedPointsWithSurfaceElevationInTheGroup()
+    Public Sub PointsFromLeaders_LeadersBecomeNamedPointsWithSurfaceElevationInTheGroup()
         Dim doc As Document = NewDrawingWithLayers("ML")
         DrawSurfaces(doc)
         Draw(doc, Leader("ML", "Valve 1", 10, 20), Leader("0", "not selected", 50, 50), Leader("ML", "Valve 2", 30, 40))
@@ -73,7 +73,7 @@ Public Class J3_J4_J9_PointModulesTests
     End Sub
 
     <Fact>
-    Public Sub J3_NoLeadersOrNoSurfaceStopsAndLeaderOffTheSurfaceIsSkipped()
+    Public Sub PointsFromLeaders_NoLeadersOrNoSurfaceStopsAndLeaderOffTheSurfaceIsSkipped()
         Dim doc As Document = NewDrawingWithLayers("ML")
         DrawSurfaces(doc)
         Draw(doc, Leader("ML", "off", 200, 200), Leader("ML", "on", 10, 20))
@@ -95,7 +95,7 @@ Public Class J3_J4_J9_PointModulesTests
         Assert.Equal(("PG (1)", "on", New Point3d(10, 20, 50)), (pt.PointName, pt.RawDescription, pt.Location))
     End Sub
 
-    ' ---- J4 ----
+    ' ---- CreatePointsAtIntersection ----
 
     Private Shared Function Poly(layer As String, ParamArray xyz As Double()) As Polyline3d
         Dim pts As New Point3dCollection
@@ -114,7 +114,7 @@ Public Class J3_J4_J9_PointModulesTests
     End Function
 
     <Fact>
-    Public Sub J4_PointPerCrossingWithTheCrossingCurvesZGroupedByItsLayer()
+    Public Sub PointsAtIntersection_PointPerCrossingWithTheCrossingCurvesZGroupedByItsLayer()
         Dim doc As Document = PipeDrawing()
         Dim m As New AcScriptObjects__Civil_CreatePointsAtIntersection With {.PipeCurveLayers = "PIPE", .CrossingCurveLayers = "POWER;GAS"}
         Assert.True(RunInEnglish(Function() m.createPointsAtIntersections(doc)).Ok)
@@ -126,7 +126,7 @@ Public Class J3_J4_J9_PointModulesTests
     End Sub
 
     <Fact>
-    Public Sub J4_NoCrossingOrNoPipeLeavesNothing()
+    Public Sub PointsAtIntersection_NoCrossingOrNoPipeLeavesNothing()
         Dim doc As Document = PipeDrawing()
         Dim m As New AcScriptObjects__Civil_CreatePointsAtIntersection With {.PipeCurveLayers = "PIPE", .CrossingCurveLayers = "WATER"}
         Dim r As (Ok As Boolean, Text As String) = RunInEnglish(Function() m.createPointsAtIntersections(doc))
@@ -140,7 +140,7 @@ Public Class J3_J4_J9_PointModulesTests
         Assert.Empty(Groups(doc))
     End Sub
 
-    ' ---- J9 ----
+    ' ---- C3DPointGroupAddAlignmentName ----
 
     ''' <summary>The alignment "ROAD" on layer "ALIGN" from (0,0) to (100,0), and layers for points.</summary>
     Private Shared Function RoadDrawing() As Document
@@ -160,7 +160,7 @@ Public Class J3_J4_J9_PointModulesTests
     End Sub
 
     <Fact>
-    Public Sub J9_OnlyPointsWithinTheToleranceJoinTheGroup()
+    Public Sub AlignmentPointGroups_OnlyPointsWithinTheToleranceJoinTheGroup()
         Dim doc As Document = RoadDrawing()
         ' On it, within 0.001 (+0.0001), just outside, past the end; then one on a layer not selected.
         AddPoints(doc, "PTS", ("WATER", 10, 0), ("WATER", 20, 0.001), ("WATER", 25, 0.0015), ("WATER", 150, 0))
@@ -173,7 +173,7 @@ Public Class J3_J4_J9_PointModulesTests
     End Sub
 
     <Fact>
-    Public Sub J9_NamingChoicesGiveTheGroupNamesTheyPromise()
+    Public Sub AlignmentPointGroups_NamingChoicesGiveTheGroupNamesTheyPromise()
         Dim doc As Document = RoadDrawing()
         AddPoints(doc, "PTS", ("WATER", 10, 0), ("", 20, 0))
         Dim m As New AcScriptObjects__Civil_C3DPointGroupAddAlignmentName With {.AlignmentLayers = "ALIGN", .C3DPointtLayers = "PTS"}

@@ -1,4 +1,4 @@
-' J6-J8: surface triangles to offset faces or solids, solids at depth with property sets, and a
+' Surface triangles to offset faces or solids, solids at depth with property sets, and a
 ' surface split by polygons, each run behind the licence check through the module's Friend function.
 Imports Autodesk.Aec.PropertyData.DatabaseServices
 Imports Autodesk.AutoCAD.ApplicationServices
@@ -9,7 +9,7 @@ Imports Autodesk.Civil.DatabaseServices.Styles
 Imports TORTERIO.CBox
 Imports Xunit
 
-Public Class J6_J8_SolidAndSplitTests
+Public Class SolidAndSplitTests
 
     ''' <summary>A 10 x 10 square on the plane z = 10 + 0.5x, with its centre: four triangles.</summary>
     Private Shared ReadOnly Tilted As Point3d() = {New Point3d(0, 0, 10), New Point3d(10, 0, 15), New Point3d(10, 10, 15),
@@ -22,7 +22,7 @@ Public Class J6_J8_SolidAndSplitTests
     End Function
 
     <Fact>
-    Public Sub J6_FacesMovedAlongTheUnitNormal_UnknownSurfaceReported()
+    Public Sub FacesWithOffset_FacesMovedAlongTheUnitNormal_UnknownSurfaceReported()
         Dim doc As Document = NewDrawing()
         Dim surf As TinSurface = MakeSurface(doc, "DGM", "0", Tilted)
         Dim m As New AcScriptObjects__Civil_SurfaceToFaceWithOffset With {.SurfaceSourceName = "DGM", .OffsetDist = 2.0}
@@ -42,7 +42,7 @@ Public Class J6_J8_SolidAndSplitTests
     End Sub
 
     <Fact>
-    Public Sub J6_SolidModeGivesThreeUnionSolids()
+    Public Sub FacesWithOffset_SolidModeGivesThreeUnionSolids()
         Dim doc As Document = NewDrawing()
         MakeSurface(doc, "DGM", "0", Tilted)
         Dim m As New AcScriptObjects__Civil_SurfaceToFaceWithOffset With {.SurfaceSourceName = "DGM", .OffsetDist = 2.0, .CreateSolid = True}
@@ -67,7 +67,7 @@ Public Class J6_J8_SolidAndSplitTests
     End Sub
 
     <Fact>
-    Public Sub J7_SolidsAtDepthWithGeologicalLayerProperties_NoMatchChangesNothing()
+    Public Sub Extrude_SolidsAtDepthWithGeologicalLayerProperties_NoMatchChangesNothing()
         Dim doc As Document = NewDrawing()
         MakeSurface(doc, "GEO_B12", "B12_3_50", Tilted)
         MakeSurface(doc, "DGM", "0", Tilted)
@@ -92,7 +92,7 @@ Public Class J6_J8_SolidAndSplitTests
     End Sub
 
     <Fact>
-    Public Sub J8_OneSurfacePerPolygonInsideIt_NoPolygonsReported()
+    Public Sub Split_OneSurfacePerPolygonInsideIt_NoPolygonsReported()
         Dim doc As Document = NewDrawing()
         Dim source As TinSurface = MakeSurface(doc, "DGM", "0", Tilted)
         Dim style As New SurfaceStyle With {.Name = "Contours"}

@@ -1,4 +1,4 @@
-' J5: a point group's points projected into a picked profile view
+' A point group's points projected into a picked profile view
 ' (ProjectObjectsToProfileView.projectObjectsToProfileView). The pick is the view's handle, typed on
 ' standard input.
 Imports System.Globalization
@@ -11,7 +11,7 @@ Imports Autodesk.Civil.DatabaseServices
 Imports TORTERIO.TORTERIOAcadConn
 Imports Xunit
 
-Public Class J5_ProfileViewTests
+Public Class ProfileViewTests
 
     ''' <summary>
     ''' A fresh drawing: alignment A through (0,0) (60,0) (60,40) from station 100, its profile view at
@@ -67,7 +67,7 @@ Public Class J5_ProfileViewTests
     End Function
 
     <Fact>
-    Public Sub J5_PointGroupProjectedIntoPickedProfileViewAsLayoutProfileAndBlocks()
+    Public Sub PointGroupProjectedIntoPickedProfileViewAsLayoutProfileAndBlocks()
         Dim d = ProfileDrawing()
         ' The alignment is picked first: refused, and the prompt asks again.
         Dim res = Run(d.Doc, d.Align.Handle.ToString & vbLf & d.View.Handle.ToString & vbLf, "MARK")
@@ -80,7 +80,7 @@ Public Class J5_ProfileViewTests
     End Sub
 
     <Fact>
-    Public Sub J5_MissingBlockGroupOrCancelCommitNothing_MultilineAttributeSetThroughMText()
+    Public Sub MissingBlockGroupOrCancelCommitNothing_MultilineAttributeSetThroughMText()
         Dim d = ProfileDrawing()
         Dim res = Run(d.Doc, d.View.Handle.ToString & vbLf, "NOPE")
         Assert.False(res.Ok)

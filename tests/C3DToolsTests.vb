@@ -1,4 +1,4 @@
-' J14-J16: C3DTools surfaces, COGO points and point groups, and property sets, as the modules call them.
+' C3DTools surfaces, COGO points and point groups, and property sets, as the modules call them.
 Imports Autodesk.Aec.PropertyData.DatabaseServices
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
@@ -7,7 +7,7 @@ Imports Autodesk.Civil.ApplicationServices
 Imports Autodesk.Civil.DatabaseServices
 Imports Xunit
 
-Public Class J14_J16_C3DToolsTests
+Public Class C3DToolsTests
 
     ''' <summary>Opens the drawn entities in the transaction, as the modules collect them.</summary>
     Private Shared Function Opened(tr As Transaction, ids As ObjectId()) As DBObjectCollection
@@ -19,7 +19,7 @@ Public Class J14_J16_C3DToolsTests
     End Function
 
     <Fact>
-    Public Sub J14_SurfaceFromPointsBlockAndPolylineIsFoundAndTriangulated()
+    Public Sub SurfaceFromPointsBlockAndPolylineIsFoundAndTriangulated()
         Dim doc As Document = NewDrawing()
         Dim db As Database = doc.Database
         ' Flat ground at 10 with a ridge at 12 from (2,5) to (8,5); plain Delaunay would cut the ridge at (5,3)-(5,7).
@@ -28,14 +28,14 @@ Public Class J14_J16_C3DToolsTests
         Dim ids As ObjectId() = Draw(doc, drawn.Take(5).Select(Function(pt) CType(New DBPoint(pt), Entity)).
                                      Concat({New BlockReference With {.Position = drawn(5)}, New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection(drawn.Skip(6).ToArray), False)}).ToArray)
         Using tr As Transaction = db.TransactionManager.StartTransaction()
-            Dim surf As TinSurface = C3DTools.createDGM(db, tr, "DGM1", "from J14")
+            Dim surf As TinSurface = C3DTools.createDGM(db, tr, "DGM1", "from points")
             Assert.True(C3DTools.addObjectsToDGM(tr, surf, Opened(tr, ids)))
             tr.Commit()
         End Using
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             Assert.Equal({"DGM1"}, C3DTools.getDgmNames(db, tr))
             Dim surf As TinSurface = C3DTools.getDGM(db, tr, "dgm1")
-            Assert.Equal("from J14", surf.Description)
+            Assert.Equal("from points", surf.Description)
             ' Every drawn point is a corner; any other corner lies on the ridge.
             Dim corners As List(Of Point3d) = C3DTools.getTrianglesFromDGM(surf).SelectMany(Function(t) {t.Vertex1, t.Vertex2, t.Vertex3}).ToList
             Assert.All(drawn, Sub(pt) Assert.Contains(pt, corners))
@@ -53,7 +53,7 @@ Public Class J14_J16_C3DToolsTests
     End Sub
 
     <Fact>
-    Public Sub J14_OverwriteFlatCurvesAndRollbackRules()
+    Public Sub OverwriteFlatCurvesAndRollbackRules()
         Dim doc As Document = NewDrawing()
         Dim db As Database = doc.Database
         Dim flat As ObjectId() = Draw(doc, New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)),
@@ -82,7 +82,7 @@ Public Class J14_J16_C3DToolsTests
     End Sub
 
     <Fact>
-    Public Sub J15_CogoPointsAndPointGroupsByDescriptionNameAndNumbers()
+    Public Sub CogoPointsAndPointGroupsByDescriptionNameAndNumbers()
         Dim doc As Document = NewDrawing()
         Dim db As Database = doc.Database
         Using tr As Transaction = db.TransactionManager.StartTransaction()
@@ -112,7 +112,7 @@ Public Class J14_J16_C3DToolsTests
     End Sub
 
     <Fact>
-    Public Sub J16_GeologicalLayerPropertiesOnABlockReference()
+    Public Sub GeologicalLayerPropertiesOnABlockReference()
         Dim doc As Document = NewDrawing()
         Dim db As Database = doc.Database
         Dim ids As ObjectId() = Draw(doc, New BlockReference, New BlockReference)

@@ -1,11 +1,11 @@
-' J1: createSurfaceFromEntities and J2: extendSurface, through their work behind the licence check.
+' createSurfaceFromEntities and extendSurface, through their work behind the licence check.
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.Civil.DatabaseServices
 Imports Xunit
 
-Public Class J1_J2_SurfaceModulesTests
+Public Class SurfaceModulesTests
 
     ''' <summary>The drawing's surfaces by name, read in a transaction of their own.</summary>
     Private Shared Function Surfaces(doc As Document) As Dictionary(Of String, TinSurface)
@@ -60,7 +60,7 @@ Public Class J1_J2_SurfaceModulesTests
     End Function
 
     <Fact>
-    Public Sub J1_OneSurfaceFromTheObjectsOnTheFilteredLayersWithItsStyle()
+    Public Sub CreateSurface_OneSurfaceFromTheObjectsOnTheFilteredLayersWithItsStyle()
         Dim doc As Document = LayeredDrawing()
         Dim m As New AcScriptObjects__Civil_createSurfaceFromEntities With {.LayerNameFilter = "A;B", .SurfaceStyleName = "standard"}
         Dim ok As Boolean = False
@@ -81,7 +81,7 @@ Public Class J1_J2_SurfaceModulesTests
     End Sub
 
     <Fact>
-    Public Sub J1_SurfaceByLayerUnknownStyleAndNoMatchingObjects()
+    Public Sub CreateSurface_SurfaceByLayerUnknownStyleAndNoMatchingObjects()
         Dim doc As Document = LayeredDrawing()
         Dim m As New AcScriptObjects__Civil_createSurfaceFromEntities With {.LayerNameFilter = "A,B", .SurfaceByLayer = True, .SurfaceStyleName = "Contours"}
         Dim ok As Boolean = False
@@ -106,7 +106,7 @@ Public Class J1_J2_SurfaceModulesTests
     End Sub
 
     <Fact>
-    Public Sub J2_ExtendSurfaceOffsetsTheBoundaryAndExtrapolatesThePlane()
+    Public Sub ExtendSurface_OffsetsTheBoundaryAndExtrapolatesThePlane()
         Dim doc As Document = PlaneSurface()
         Dim m As New AcScriptObjects__Civil_extendSurface With {.ExtendDistance = 1.0}
         Dim ok As Boolean = False
@@ -126,7 +126,7 @@ Public Class J1_J2_SurfaceModulesTests
     End Sub
 
     <Fact>
-    Public Sub J2_CornersWhoseSamplesLeaveTheSurfaceGetNoVertex()
+    Public Sub ExtendSurface_CornersWhoseSamplesLeaveTheSurfaceGetNoVertex()
         ' On the thin end of this strip the samples past the corners fall off the surface.
         Dim doc As Document = NewDrawing()
         MakeSurface(doc, "DGM01", "0", {New Point3d(0, 0, 10), New Point3d(10, 0, 15), New Point3d(10, 1, 15), New Point3d(0, 0.02, 10)})
@@ -140,7 +140,7 @@ Public Class J1_J2_SurfaceModulesTests
     End Sub
 
     <Fact>
-    Public Sub J2_UnknownSurfaceIsReportedAndNothingIsDrawn()
+    Public Sub ExtendSurface_UnknownSurfaceIsReportedAndNothingIsDrawn()
         Dim doc As Document = PlaneSurface()
         Dim m As New AcScriptObjects__Civil_extendSurface With {.SurfaceName = "DGM02"}
         Dim ok As Boolean = True
