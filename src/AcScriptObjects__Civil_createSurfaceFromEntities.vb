@@ -300,9 +300,7 @@ Imports TORTERIO.TORTERIOTools.TORTERIOMessaging
 		If SurfTIN IsNot Nothing Then
 			' A blank layer name leaves the surface on the layer createDGM gave it.
 			If Not String.IsNullOrWhiteSpace(SurfaceDestLayer) Then
-				Dim LayerID As ObjectId
-				LayerID = createLayer(TrAct, AcadDocDB, SurfaceDestLayer, CShort(7), -1, 0.0, "", True, True, CShort(0))
-				SurfTIN.LayerId = LayerID
+				SurfTIN.LayerId = createLayer(TrAct, AcadDocDB, SurfaceDestLayer, CShort(7), -1, 0.0, "", True, True, CShort(0))
 			End If
 			If SurfaceStyle IsNot Nothing Then
 				SurfTIN.StyleId = SurfaceStyle.Id

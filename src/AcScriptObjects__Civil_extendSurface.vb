@@ -272,8 +272,8 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
                         Dim polys As New DBObjectCollection
                         If plines.Count > 0 Then
                             For Each pl In plines
-                                Dim cn As New Polyline3d(Poly3dType.SimplePoly, pl.getPoints(), pl.isClosed)
-                                polys.Add(cn)
+                                Dim plBoundary As New Polyline3d(Poly3dType.SimplePoly, pl.getPoints(), pl.isClosed)
+                                polys.Add(plBoundary)
                             Next
                         End If
 
@@ -322,7 +322,7 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
                                     AcadTrans.AddNewlyCreatedDBObject(plne3d, True)
 
                                     For Each pnt As Point3d In cPnts
-                                        Dim newPtns As New DBObjectCollection
+                                        Dim rayLines As New DBObjectCollection
                                         Dim cpto As Point3d = crv.GetClosestPointTo(pnt, False)
                                         Dim prmAtCpto As Double = crv.GetParameterAtPoint(cpto)
                                         ' On a polyline, whole-number parameters fall on vertices.
@@ -332,7 +332,7 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
                                         If Math.Abs(prmAtCpto - CInt(prmAtCpto)) < 0.0001 Then
                                             Dim linex As New Line(pnt, cpto)
                                             linex.ColorIndex = 1 'interferes borders
-                                            newPtns.Add(linex)
+                                            rayLines.Add(linex)
                                         Else
                                             ' CType to Integer rounds to the nearest whole number
                                             ' (halves to even) rather than truncating, so cio is
@@ -350,49 +350,49 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
                                             ' elevation.
                                             If lineIO.Length <= pExtendDistance * 1.1 Then
                                                 cntr += 1
-                                                newPtns.Add(lineIO)
+                                                rayLines.Add(lineIO)
                                             Else
                                                 lineIO.Dispose()
                                             End If
                                             If lineO.Length <= pExtendDistance * 1.1 Then
                                                 cntr += 1
-                                                newPtns.Add(lineO)
+                                                rayLines.Add(lineO)
                                             Else
                                                 lineO.Dispose()
                                             End If
                                             If lineIU.Length <= pExtendDistance * 1.1 Then
                                                 cntr += 1
-                                                newPtns.Add(lineIU)
+                                                rayLines.Add(lineIU)
                                             Else
                                                 lineIU.Dispose()
                                             End If
                                         End If
 
-                                        Dim dElev As Double = 0.02
+                                        Dim dSampleDist As Double = 0.02
                                         Dim cumElev As Double = 0
                                         Dim cumElevcntr As Integer = 0
-                                        For Each rayLine As Line In newPtns
+                                        For Each rayLine As Line In rayLines
                                             Try
                                                 ' Both samples run from the offset point along the
                                                 ' ray and past its end on the original boundary.
-                                                ' PtNo lies dElev (0.02) inside the surface and PtO
-                                                ' lies 2 * dElev (0.04) inside, so both can be read
+                                                ' PtNo lies dSampleDist (0.02) inside the surface and PtO
+                                                ' lies 2 * dSampleDist (0.04) inside, so both can be read
                                                 ' with FindElevationAtXY.
-                                                Dim PtNo As Point3d = PolarPoint3D(pnt, pnt.GetVectorTo(rayLine.EndPoint).AngleOnPlane(New Plane()), rayLine.Length + dElev)
-                                                Dim PtO As Point3d = PolarPoint3D(pnt, pnt.GetVectorTo(rayLine.EndPoint).AngleOnPlane(New Plane()), rayLine.Length + dElev * 2)
+                                                Dim PtNo As Point3d = PolarPoint3D(pnt, pnt.GetVectorTo(rayLine.EndPoint).AngleOnPlane(New Plane()), rayLine.Length + dSampleDist)
+                                                Dim PtO As Point3d = PolarPoint3D(pnt, pnt.GetVectorTo(rayLine.EndPoint).AngleOnPlane(New Plane()), rayLine.Length + dSampleDist * 2)
 
                                                 Dim PntNo As New Point3d(PtNo.X, PtNo.Y, dgm.FindElevationAtXY(PtNo.X, PtNo.Y))
                                                 Dim PntO As New Point3d(PtO.X, PtO.Y, dgm.FindElevationAtXY(PtO.X, PtO.Y))
 
                                                 Dim dElevNo As Double = PntO.Z - PntNo.Z
                                                 ' Linear extrapolation back to the offset point.
-                                                ' dElevNo / dElev is the slope per unit length along
+                                                ' dElevNo / dSampleDist is the slope per unit length along
                                                 ' the ray, and the distance from the PtO sample back
-                                                ' to pnt is rayLine.Length + 2 * dElev. Example: ray
+                                                ' to pnt is rayLine.Length + 2 * dSampleDist. Example: ray
                                                 ' length 1.0, elevation 10.00 at PtNo and 10.01 at
                                                 ' PtO gives a slope of 0.01 / 0.02 = 0.5, so Z =
                                                 ' 10.01 - 0.5 * 1.04 = 9.49.
-                                                Dim pntINT As New Point3d(pnt.X, pnt.Y, PntO.Z - dElevNo / dElev * (rayLine.Length + dElev * 2))
+                                                Dim pntINT As New Point3d(pnt.X, pnt.Y, PntO.Z - dElevNo / dSampleDist * (rayLine.Length + dSampleDist * 2))
                                                 cumElev += pntINT.Z
                                                 cumElevcntr += 1
                                             Catch ex As Exception
@@ -506,13 +506,11 @@ Imports TORTERIO.TORTERIOAcadConn.TORTERIOAcTools
         ''' True only when the chain has vertices and its first vertex lies within Tolerance of Pnt.
         ''' </summary>
         Public Function matchesStartPnt(ByVal Pnt As Point3d) As Boolean
-            Dim retVal As Boolean = (0 < pVertices.Count AndAlso pVertices(pIndexMin).DistanceTo(Pnt) <= myPline.Tolerance)
-            Return retVal
+            Return 0 < pVertices.Count AndAlso pVertices(pIndexMin).DistanceTo(Pnt) <= myPline.Tolerance
         End Function
 
         Public Function matchesEndPnt(ByVal Pnt As Point3d) As Boolean
-            Dim retVal As Boolean = (0 < pVertices.Count AndAlso pVertices(pIndexMax).DistanceTo(Pnt) <= myPline.Tolerance)
-            Return retVal
+            Return 0 < pVertices.Count AndAlso pVertices(pIndexMax).DistanceTo(Pnt) <= myPline.Tolerance
         End Function
 
         Public Function getPoints() As Point3dCollection

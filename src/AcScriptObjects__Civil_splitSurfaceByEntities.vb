@@ -267,13 +267,13 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
                     If pPropertySetCreate Then C3DTools.PropertySetTools.createPropertySet_3PGEO(AcadDoc.Database, trDB)
 
                     'AUSWAHL der Objekte
-                    Dim BreakAtNodeObjIDs As ObjectIdCollection = TORTERIOAcTools.selectMultipleCurves(AcadDoc, "",
+                    Dim PolygonObjIDs As ObjectIdCollection = TORTERIOAcTools.selectMultipleCurves(AcadDoc, "",
                                                                                                   strSearchLayerName,
                                                                                                   True, True, False, False, False, False)
 
                     ' With no polygons, bReturn becomes False. The surface lookup, cropping and
                     ' commit are then all skipped.
-                    If BreakAtNodeObjIDs Is Nothing OrElse BreakAtNodeObjIDs.Count <= 0 Then
+                    If PolygonObjIDs Is Nothing OrElse PolygonObjIDs.Count <= 0 Then
                         If CBoxBase.LanguageCodeShort.ToUpper.StartsWith("DE") Then
                             TORTERIOMessaging.MessageAdd2("Keine Polygon-Objekte lt. Layerfilter gefunden.", Nothing, TORTERIOMessaging.MsgTypes.Critikal, False, Nothing)
                         Else
@@ -299,16 +299,16 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
                     Dim DGMtriCrop As New Dictionary(Of String, List(Of myTriangle))
                     Dim DGMpolygons As New Dictionary(Of String, Point3dCollection)
                     If bReturn Then
-                        For Each objID As ObjectId In BreakAtNodeObjIDs
+                        For Each objID As ObjectId In PolygonObjIDs
                             ' Erased or invalid ids are passed over silently.
                             If objID.IsValid AndAlso Not objID.IsErased Then
-                                Dim TempPolyline = CType(trDB.GetObject(objID, OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Curve)
+                                Dim PolygonCurve = CType(trDB.GetObject(objID, OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Curve)
 
                                 ' The crop boundary is built from these points only. For a
                                 ' polyline that means its vertices, so arcs between vertices are
                                 ' not followed.
                                 Dim stretchPoints As New Point3dCollection()
-                                TempPolyline.GetStretchPoints(stretchPoints)
+                                PolygonCurve.GetStretchPoints(stretchPoints)
 
                                 ' Nothing or an empty list means cropping failed or found no
                                 ' terrain. Such a polygon is skipped and the run goes on.
@@ -316,7 +316,7 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
 
                                 If triListNEW IsNot Nothing AndAlso triListNEW.Count > 0 Then
                                     Dim iTemp As Integer = 0
-                                    Dim str2check As String = TempPolyline.Layer
+                                    Dim str2check As String = PolygonCurve.Layer
                                     ' If several polygons share a layer, the first keeps the plain
                                     ' layer name as key and later ones get ";1", ";2" and so on
                                     ' (e.g. "Pads", "Pads;1", "Pads;2"). The ';' separator lets
@@ -324,7 +324,7 @@ Public Class AcScriptObjects__Civil_splitSurfaceByEntities
                                     ' layer name itself holds no ';'.
                                     Do While DGMtriCrop.ContainsKey(str2check)
                                         iTemp += 1
-                                        str2check = TempPolyline.Layer & ";" & iTemp.ToString
+                                        str2check = PolygonCurve.Layer & ";" & iTemp.ToString
                                     Loop
 
                                     DGMtriCrop.Add(str2check, triListNEW)
