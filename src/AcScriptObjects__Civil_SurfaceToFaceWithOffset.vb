@@ -321,12 +321,12 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                         Dim mTINTris As TinSurfaceTriangleCollection = mC3Dsource.Triangles
 
                         'Alternative vorher gesucht
-                        Dim mVertingDict As Dictionary(Of String, Solid3d) = New Dictionary(Of String, Solid3d) 'solids for vertices
-                        Dim mVerlinDict As Dictionary(Of String, Solid3d) = New Dictionary(Of String, Solid3d) 'solids for lines
+                        Dim mVertexDict As Dictionary(Of String, Solid3d) = New Dictionary(Of String, Solid3d) 'solids for vertices
+                        Dim mEdgeDict As Dictionary(Of String, Solid3d) = New Dictionary(Of String, Solid3d) 'solids for lines
                         ' Holds one solid per triangle. Triangles are keyed by their running number,
                         ' while edges and vertices use the string keys built by getEdgeKey and
                         ' getVertexKey.
-                        Dim mTrigunDict As Dictionary(Of Integer, Solid3d) = New Dictionary(Of Integer, Solid3d) 'solids for triangles
+                        Dim mTriangleDict As Dictionary(Of Integer, Solid3d) = New Dictionary(Of Integer, Solid3d) 'solids for triangles
 
                         ' An empty or missing triangle collection sets mRetBool to False, so the
                         ' transaction is not committed and nothing is kept.
@@ -365,50 +365,50 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                                     mSolid.CreateExtrudedSolid(mFace, mVec * pOffsetDist, New SweepOptions())
                                     mFace.Dispose()
                                     'store SID to verify union at the end
-                                    mTrigunDict.Add(mTrigunDict.Count, mSolid)
+                                    mTriangleDict.Add(mTriangleDict.Count, mSolid)
 
                                     'prepare corrosponding 3D Objects for Union later
 
                                     'Create Solid3D for Edge 1
-                                    If Not mVerlinDict.ContainsKey(getEdgeKey(mTriangle.Edge1)) Then
+                                    If Not mEdgeDict.ContainsKey(getEdgeKey(mTriangle.Edge1)) Then
                                         ' Neighbouring triangles share edges. The key check
                                         ' creates one cylinder per shared edge, so the union never
                                         ' gets duplicate overlapping bodies.
                                         Dim mSldSide As Solid3d = getCylinderByEdge(mTriangle.Edge1, mOpt)
-                                        mVerlinDict.Add(getEdgeKey(mTriangle.Edge1), mSldSide)
+                                        mEdgeDict.Add(getEdgeKey(mTriangle.Edge1), mSldSide)
                                     End If
 
                                     'Create Solid3D for Edge 2
-                                    If Not mVerlinDict.ContainsKey(getEdgeKey(mTriangle.Edge2)) Then
+                                    If Not mEdgeDict.ContainsKey(getEdgeKey(mTriangle.Edge2)) Then
                                         Dim mSldSide As Solid3d = getCylinderByEdge(mTriangle.Edge2, mOpt)
-                                        mVerlinDict.Add(getEdgeKey(mTriangle.Edge2), mSldSide)
+                                        mEdgeDict.Add(getEdgeKey(mTriangle.Edge2), mSldSide)
                                     End If
 
                                     'Create Solid3D for Edge 3
-                                    If Not mVerlinDict.ContainsKey(getEdgeKey(mTriangle.Edge3)) Then
+                                    If Not mEdgeDict.ContainsKey(getEdgeKey(mTriangle.Edge3)) Then
                                         Dim mSldSide As Solid3d = getCylinderByEdge(mTriangle.Edge3, mOpt)
-                                        mVerlinDict.Add(getEdgeKey(mTriangle.Edge3), mSldSide)
+                                        mEdgeDict.Add(getEdgeKey(mTriangle.Edge3), mSldSide)
                                     End If
 
 
                                     'Create Solid3D for Vertex 1
-                                    If Not mVertingDict.ContainsKey(getVertexKey(mTriangle.Vertex1)) Then
+                                    If Not mVertexDict.ContainsKey(getVertexKey(mTriangle.Vertex1)) Then
                                         ' Vertices are shared by several triangles, so each sphere
                                         ' is created once per vertex key.
-                                        Dim mSldSide As Solid3d = getSphereByVertex(mTriangle.Vertex1, mOpt)
-                                        mVertingDict.Add(getVertexKey(mTriangle.Vertex1), mSldSide)
+                                        Dim mSldSphere As Solid3d = getSphereByVertex(mTriangle.Vertex1, mOpt)
+                                        mVertexDict.Add(getVertexKey(mTriangle.Vertex1), mSldSphere)
                                     End If
 
                                     'Create Solid3D for Vertex 2
-                                    If Not mVertingDict.ContainsKey(getVertexKey(mTriangle.Vertex2)) Then
-                                        Dim mSldSide As Solid3d = getSphereByVertex(mTriangle.Vertex2, mOpt)
-                                        mVertingDict.Add(getVertexKey(mTriangle.Vertex2), mSldSide)
+                                    If Not mVertexDict.ContainsKey(getVertexKey(mTriangle.Vertex2)) Then
+                                        Dim mSldSphere As Solid3d = getSphereByVertex(mTriangle.Vertex2, mOpt)
+                                        mVertexDict.Add(getVertexKey(mTriangle.Vertex2), mSldSphere)
                                     End If
 
                                     'Create Solid3D for Vertex 3
-                                    If Not mVertingDict.ContainsKey(getVertexKey(mTriangle.Vertex3)) Then
-                                        Dim mSldSide As Solid3d = getSphereByVertex(mTriangle.Vertex3, mOpt)
-                                        mVertingDict.Add(getVertexKey(mTriangle.Vertex3), mSldSide)
+                                    If Not mVertexDict.ContainsKey(getVertexKey(mTriangle.Vertex3)) Then
+                                        Dim mSldSphere As Solid3d = getSphereByVertex(mTriangle.Vertex3, mOpt)
+                                        mVertexDict.Add(getVertexKey(mTriangle.Vertex3), mSldSphere)
                                     End If
 
 
@@ -427,7 +427,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                             Dim mUnionCountError As Integer = 0
                             ' The meter ticks once per loop pass over all three dictionaries. In
                             ' face mode all three are empty, so the union loops do nothing.
-                            Dim mTotalCount As Integer = mTrigunDict.Count + mVerlinDict.Count + mVertingDict.Count
+                            Dim mTotalCount As Integer = mTriangleDict.Count + mEdgeDict.Count + mVertexDict.Count
                             Dim mPr As ProgressMeter = New ProgressMeter
                             mPr.Start("Processing ...")
                             mPr.SetLimit(mTotalCount)
@@ -436,7 +436,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                             ' Starts as a solid without bodies. The first successful union gives
                             ' it its first body.
                             Dim mSumSolid1 As Solid3d = New Solid3d 'make solid3D without bodies
-                            For Each mSolid3D As Solid3d In mTrigunDict.Values
+                            For Each mSolid3D As Solid3d In mTriangleDict.Values
                                 ' Both copies are taken before the union. mSldNewClone holds the
                                 ' sum as it was before this step, and mSldClone holds the part so
                                 ' it can still be shown on its own if the union throws.
@@ -482,7 +482,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
 
                             'second run with edges
                             Dim mSumSolid2 As Solid3d = New Solid3d 'make solid3D without bodies
-                            For Each mSolid3D As Solid3d In mVerlinDict.Values
+                            For Each mSolid3D As Solid3d In mEdgeDict.Values
                                 Dim mSldClone As Solid3d = mSolid3D.Clone
                                 Dim mSldNewClone As Solid3d = mSumSolid2.Clone
 
@@ -516,7 +516,7 @@ Public Class AcScriptObjects__Civil_SurfaceToFaceWithOffset
                             Dim mSumSolid3 As Solid3d = New Solid3d 'make solid3D without bodies
                             ' Same pattern as the triangle pass, with the running sum restored
                             ' from the copy taken before a failed union.
-                            For Each mSolid3D As Solid3d In mVertingDict.Values
+                            For Each mSolid3D As Solid3d In mVertexDict.Values
                                 Dim mSldClone As Solid3d = mSolid3D.Clone
                                 Dim mSldNewClone As Solid3d = mSumSolid3.Clone
 

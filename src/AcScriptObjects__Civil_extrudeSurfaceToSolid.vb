@@ -225,9 +225,9 @@ Imports System.Xml.Serialization
                             C3DTools.PropertySetTools.createPropertySet_3PGEO(AcadDoc.Database, tr)
                         End If
 
-                        Dim DGMFilterNames As List(Of String) = C3DTools.getDgmNames(AcadDoc.Database, tr)
+                        Dim DGMNames As List(Of String) = C3DTools.getDgmNames(AcadDoc.Database, tr)
                         ' Both a Nothing result and an empty list count as "no surfaces".
-                        If DGMFilterNames Is Nothing OrElse DGMFilterNames.Count = 0 Then
+                        If DGMNames Is Nothing OrElse DGMNames.Count = 0 Then
                             'keine DGM's vorhanden
                             If LanguageCodeShort.ToUpper.StartsWith("DE") = True Then
                                 TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Keine DGM's in der Zeichnung vorhanden.", vbNullString, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WARNING)
@@ -245,10 +245,10 @@ Imports System.Xml.Serialization
 
                             ' Semicolons are treated like commas. Entries are not trimmed here, so
                             ' "A, B" yields " B".
-                            Dim Names() As String = pSurfaceNamesToExtrude.Replace(";", ",").Split(","c)
+                            Dim FilterNames() As String = pSurfaceNamesToExtrude.Replace(";", ",").Split(","c)
 
-                            For Each strSurfName In DGMFilterNames
-                                If CBoxToolsCAD.isStringPartOfList(strSurfName, Names, False) = True Then
+                            For Each strSurfName In DGMNames
+                                If CBoxToolsCAD.isStringPartOfList(strSurfName, FilterNames, False) = True Then
 
                                     Dim surf As TinSurface = C3DTools.getDGM(AcadDoc.Database, tr, strSurfName)
 
@@ -273,16 +273,16 @@ Imports System.Xml.Serialization
                                                 ' For example, with parts "12" and "50" the bottom
                                                 ' height is -12.50. If either part is not numeric,
                                                 ' the solid gets no property set.
-                                                Dim strEG As Double
+                                                Dim dEG As Double
                                                 If Not Double.TryParse(TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(strEbeneName, 2, "_") & "." &
                                                                             TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(strEbeneName, 3, "_"),
-                                                                            Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, strEG) Then Continue For
-                                                strEG = -1 * strEG
+                                                                            Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dEG) Then Continue For
+                                                dEG = -1 * dEG
                                                 ' The top height is the bottom plus the extrusion
                                                 ' height, e.g. -12.5 + 3.0 = -9.5. A negative
                                                 ' extrusion height puts the top below the bottom.
-                                                Dim strDG As Double = strEG + pExtrudeHeight
-                                                C3DTools.PropertySetTools.addPropertiesToGeom_3PGEO(AcadDoc.Database, tr, solid, strGebäudeID, strDG, strEG)
+                                                Dim dDG As Double = dEG + pExtrudeHeight
+                                                C3DTools.PropertySetTools.addPropertiesToGeom_3PGEO(AcadDoc.Database, tr, solid, strGebäudeID, dDG, dEG)
                                             Next
                                         End If
                                     End If

@@ -38,10 +38,10 @@ Public Class C3DTools
     ''' <remarks>Open surface with write permission.</remarks>
     Public Shared Function createDGM(ByRef AcadDocDB As Database, ByRef TrAct As Transaction, ByVal Name As String, ByVal Description As String, Optional ByVal Overwrite As Boolean = True) As TinSurface
         Dim ReturnSurf As TinSurface = Nothing
-        Dim C3DSurfbjID As ObjectId = findSurfaceByName(AcadDocDB, TrAct, Name)
+        Dim C3DSurfObjID As ObjectId = findSurfaceByName(AcadDocDB, TrAct, Name)
         Dim C3DSurface As Autodesk.Civil.DatabaseServices.Surface = Nothing
-        If C3DSurfbjID.IsValid Then
-            C3DSurface = TrAct.GetObject(C3DSurfbjID, OpenMode.ForRead)
+        If C3DSurfObjID.IsValid Then
+            C3DSurface = TrAct.GetObject(C3DSurfObjID, OpenMode.ForRead)
         End If
         ' With Overwrite, the existing surface is erased and a new one with the same name is
         ' created, so the returned surface has a new ObjectId. Without Overwrite, an existing
@@ -54,8 +54,8 @@ Public Class C3DTools
         If C3DSurface IsNot Nothing Then
             ReturnSurf = C3DSurface
         Else
-            Dim C3DSurfbjID1 As ObjectId = TinSurface.Create(AcadDocDB, Name)
-            Dim C3DTinSurface As TinSurface = TrAct.GetObject(C3DSurfbjID1, OpenMode.ForWrite)
+            Dim C3DTinSurfObjID As ObjectId = TinSurface.Create(AcadDocDB, Name)
+            Dim C3DTinSurface As TinSurface = TrAct.GetObject(C3DTinSurfObjID, OpenMode.ForWrite)
             ' The description is set only when it has visible text; blank input keeps the
             ' default.
             If Not String.IsNullOrWhiteSpace(Description) Then
@@ -150,11 +150,11 @@ Public Class C3DTools
     ''' <remarks></remarks>
     Public Shared Function getDGM(ByRef AcadDocDB As Database, ByRef TrAct As Transaction, ByVal Name As String) As TinSurface
         Dim ReturnSurf As TinSurface = Nothing
-        Dim C3DSurfbjID As ObjectId = findSurfaceByName(AcadDocDB, TrAct, Name)
+        Dim C3DSurfObjID As ObjectId = findSurfaceByName(AcadDocDB, TrAct, Name)
         ' Nothing is returned when no surface has this name. A found surface is opened for
         ' read only.
-        If C3DSurfbjID.IsValid Then
-            ReturnSurf = TrAct.GetObject(C3DSurfbjID, OpenMode.ForRead)
+        If C3DSurfObjID.IsValid Then
+            ReturnSurf = TrAct.GetObject(C3DSurfObjID, OpenMode.ForRead)
         End If
         Return ReturnSurf
     End Function
@@ -230,8 +230,7 @@ Public Class C3DTools
             Dim C3DPoint3d As New Point3d(PntCoord.X, PntCoord.Y, PntCoord.Z)
 
             '2. Create Cogopoint
-            Dim cgp As CogoPointCollection = C3DDoc.CogoPoints
-            Dim obj As CogoPoint = TrAct.GetObject(cgp.Add(C3DPoint3d, True), OpenMode.ForWrite)
+            Dim obj As CogoPoint = TrAct.GetObject(C3DDoc.CogoPoints.Add(C3DPoint3d, True), OpenMode.ForWrite)
 
             '3. Set Cogopoint Properties
             If Not String.IsNullOrWhiteSpace(PointName) Then obj.PointName = PointName
@@ -332,8 +331,7 @@ Public Class C3DTools
             If Not String.IsNullOrWhiteSpace(PointNumberListStr) Then
                 Dim StdQuery As StandardPointGroupQuery = C3DPntGrp.GetQuery
                 If StdQuery Is Nothing Then StdQuery = New StandardPointGroupQuery
-                Dim qString As String = StdQuery.IncludeNumbers
-                If String.IsNullOrWhiteSpace(qString) Then
+                If String.IsNullOrWhiteSpace(StdQuery.IncludeNumbers) Then
                     StdQuery.IncludeNumbers = PointNumberListStr
                 Else
                     ' Numbers are appended to the group's existing include list with a comma,
@@ -363,8 +361,7 @@ Public Class C3DTools
         If C3DDoc.PointGroups.Contains(Name) Then
             Return TrAct.GetObject(C3DDoc.PointGroups.Item(Name), OpenMode)
         Else
-            Dim RetPointGroupId As ObjectId = C3DDoc.PointGroups.Add(Name)
-            Return TrAct.GetObject(RetPointGroupId, OpenMode)
+            Return TrAct.GetObject(C3DDoc.PointGroups.Add(Name), OpenMode)
         End If
     End Function
 
