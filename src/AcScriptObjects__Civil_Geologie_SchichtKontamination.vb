@@ -227,11 +227,11 @@ Imports System.IO
                                     ' "UK_A_01_50". Blocks and squares of the same type and
                                     ' depth share one layer, and offsets of opposite sign land
                                     ' on the same layer.
-                                    Dim TmpLayer As String = Me.LayerPrefix & TypeLayerString & "_" & TmpOffsetString
+                                    Dim TmpLayerName As String = Me.LayerPrefix & TypeLayerString & "_" & TmpOffsetString
                                     ' A failed insert is only recorded, once per row, for the
                                     ' summary message below. The square at that depth is still
                                     ' drawn.
-                                    If AcScriptObjects__Civil_Geologie_SchichtUnterkanten.insertBlock(TrAct, MS, BlockId, LabelText, TmpPos.Z, TmpPos, TmpLayer) = False Then
+                                    If AcScriptObjects__Civil_Geologie_SchichtUnterkanten.insertBlock(TrAct, MS, BlockId, LabelText, TmpPos.Z, TmpPos, TmpLayerName) = False Then
                                         If FailedRows.Contains(SP.Row) = False Then
                                             FailedRows.Add(SP.Row)
                                         End If
@@ -241,16 +241,16 @@ Imports System.IO
                                     With TestSquare
                                         ' The square's layer is set here. The block's layer
                                         ' goes in as the last insertBlock argument.
-                                        .LayerId = CBoxToolsCAD.createLayer(TrAct, MS.Database, TmpLayer, False)
-                                        Dim TmpLayer2 As LayerTableRecord = TORTERIOAcTools.getLayerDef(TrAct, TmpDb, TmpLayer, OpenMode.ForWrite)
+                                        .LayerId = CBoxToolsCAD.createLayer(TrAct, MS.Database, TmpLayerName, False)
+                                        Dim TmpLayerRecord As LayerTableRecord = TORTERIOAcTools.getLayerDef(TrAct, TmpDb, TmpLayerName, OpenMode.ForWrite)
                                         ' Colours are looked up by the exact cell text, and
                                         ' types without an entry get black. The type is part
                                         ' of the layer name, so every write to a given layer
                                         ' sets the same colour.
                                         If TextColors.ContainsKey(TypeLayerString) Then
-                                            TmpLayer2.Color = Autodesk.AutoCAD.Colors.Color.FromRgb(TextColors(TypeLayerString).R, TextColors(TypeLayerString).G, TextColors(TypeLayerString).B)
+                                            TmpLayerRecord.Color = Autodesk.AutoCAD.Colors.Color.FromRgb(TextColors(TypeLayerString).R, TextColors(TypeLayerString).G, TextColors(TypeLayerString).B)
                                         Else
-                                            TmpLayer2.Color = Autodesk.AutoCAD.Colors.Color.FromRgb(0, 0, 0)
+                                            TmpLayerRecord.Color = Autodesk.AutoCAD.Colors.Color.FromRgb(0, 0, 0)
                                         End If
 
                                     End With
@@ -297,11 +297,11 @@ Imports System.IO
         Return Result
     End Function
 
-    Private Function getColumnNumbers(ByVal ExcelFile As ExcelPackage, ByVal WorkBookName As String, ByVal RowNumber As Integer) As Dictionary(Of Integer, Double)
+    Private Function getColumnNumbers(ByVal ExcelFile As ExcelPackage, ByVal WorkSheetName As String, ByVal RowNumber As Integer) As Dictionary(Of Integer, Double)
         Dim Result As New Dictionary(Of Integer, Double)
 
         Dim WorkSheet As ExcelWorksheet
-        WorkSheet = ExcelFile.Workbook.Worksheets(WorkBookName)
+        WorkSheet = ExcelFile.Workbook.Worksheets(WorkSheetName)
         If WorkSheet Is Nothing = False Then
             ' On a sheet without cells Dimension is Nothing. That throws outside the per-cell
             ' Try and ends the run.
@@ -397,12 +397,10 @@ Imports System.IO
     End Function
 
     Private Function convertOffsetString(Offset As Double) As String
-        Dim Result As String = ""
         ' The sign is dropped and two decimals are kept, with at least two integer digits.
         ' The invariant culture's dot becomes "_" in every language: -1.5 and +1.5 both give
         ' "01_50", 0.25 gives "00_25" and 123.4 gives "123_40".
-        Result = Math.Abs(Offset).ToString("00.00", Globalization.CultureInfo.InvariantCulture).Replace(".", "_")
-        Return Result
+        Return Math.Abs(Offset).ToString("00.00", Globalization.CultureInfo.InvariantCulture).Replace(".", "_")
     End Function
 
 
@@ -457,8 +455,8 @@ Imports System.IO
         Get
             Return Me.pFilePathExcel
         End Get
-        Set(ByVal qqq As String)
-            Me.pFilePathExcel = qqq
+        Set(ByVal value As String)
+            Me.pFilePathExcel = value
         End Set
     End Property
     <Browsable(True)>
@@ -469,8 +467,8 @@ Imports System.IO
         Get
             Return Me.pExcelSheetName
         End Get
-        Set(ByVal qqq As String)
-            Me.pExcelSheetName = qqq
+        Set(ByVal value As String)
+            Me.pExcelSheetName = value
         End Set
     End Property
 
@@ -482,8 +480,8 @@ Imports System.IO
         Get
             Return Me.pExcelSheetNameColors
         End Get
-        Set(ByVal qqq As String)
-            Me.pExcelSheetNameColors = qqq
+        Set(ByVal value As String)
+            Me.pExcelSheetNameColors = value
         End Set
     End Property
 
@@ -495,8 +493,8 @@ Imports System.IO
         Get
             Return Me.pFirstColumn
         End Get
-        Set(ByVal qqq As Integer)
-            Me.pFirstColumn = qqq
+        Set(ByVal value As Integer)
+            Me.pFirstColumn = value
         End Set
     End Property
 
@@ -508,8 +506,8 @@ Imports System.IO
         Get
             Return Me.pRowNumberLayerHeader
         End Get
-        Set(ByVal qqq As Integer)
-            Me.pRowNumberLayerHeader = qqq
+        Set(ByVal value As Integer)
+            Me.pRowNumberLayerHeader = value
         End Set
     End Property
 
@@ -522,8 +520,8 @@ Imports System.IO
         Get
             Return Me.pLayerNameGrid
         End Get
-        Set(qqq As String)
-            Me.pLayerNameGrid = qqq
+        Set(value As String)
+            Me.pLayerNameGrid = value
         End Set
     End Property
     <Browsable(True)>
@@ -534,8 +532,8 @@ Imports System.IO
         Get
             Return Me.pGridSquareSize
         End Get
-        Set(qqq As Double)
-            Me.pGridSquareSize = qqq
+        Set(value As Double)
+            Me.pGridSquareSize = value
         End Set
     End Property
 
@@ -547,8 +545,8 @@ Imports System.IO
         Get
             Return Me.pLayerPrefix
         End Get
-        Set(qqq As String)
-            Me.pLayerPrefix = qqq
+        Set(value As String)
+            Me.pLayerPrefix = value
         End Set
     End Property
 #End Region

@@ -356,27 +356,27 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtKontaminationTabellenBlock
     ''' Maps column index to header depth for every numeric cell in the header row. A missing
     ''' sheet yields an empty map, and then no block is inserted.
     ''' </summary>
-    Private Function getColumnNumbers(ExcelFile As ExcelPackage, WorkBookName As String, RowNumber As Integer) As Dictionary(Of Integer, Double)
+    Private Function getColumnNumbers(ExcelFile As ExcelPackage, WorkSheetName As String, RowNumber As Integer) As Dictionary(Of Integer, Double)
         Dim dicReturn As Dictionary(Of Integer, Double) = New Dictionary(Of Integer, Double)
 
 
-        Dim sheet As ExcelWorksheet = ExcelFile.Workbook.Worksheets(WorkBookName)
+        Dim sheet As ExcelWorksheet = ExcelFile.Workbook.Worksheets(WorkSheetName)
         If sheet Is Nothing = False Then
 
             ' The scan starts at column 1, so any numeric cell in this row counts as a depth
             ' column, even in the point name or coordinate columns.
             Dim lastColumn As Integer = sheet.Dimension.End.Column
-            For iR As Integer = 1 To lastColumn
+            For iC As Integer = 1 To lastColumn
 
 
                 Try
-                    Dim strValue As Object = sheet.GetValue(RowNumber, iR)
-                    If strValue IsNot Nothing Then
-                        Dim strV As String = strValue.ToString
+                    Dim cellValue As Object = sheet.GetValue(RowNumber, iC)
+                    If cellValue IsNot Nothing Then
+                        Dim strV As String = cellValue.ToString
                         ' IsNumeric and Double.Parse both use the current culture, so "1,5"
                         ' and "1.5" read differently depending on it.
                         If IsNumeric(strV) = True Then
-                            dicReturn.Add(iR, Double.Parse(strV))
+                            dicReturn.Add(iC, Double.Parse(strV))
                         End If
                     End If
                 Catch ex As System.Exception

@@ -541,13 +541,13 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
     ''' Builds the point list from the named sheet. Rows that cannot be read are collected and
     ''' reported in a single message.
     ''' </summary>
-    Friend Shared Function getSamplePoints(ByVal ExcelFile As ExcelPackage, ByVal WorkbookName As String,
+    Friend Shared Function getSamplePoints(ByVal ExcelFile As ExcelPackage, ByVal WorksheetName As String,
                                            ByVal FirstColumn As Integer) As List(Of ExcelSchichtTestPunkt)
         Dim tList_SampPoints As New List(Of ExcelSchichtTestPunkt)
         Dim tList_ErrorLine As New List(Of Integer)
         ' EPPlus returns Nothing for a sheet name that is not in the workbook, which is checked
         ' below.
-        Dim tExcelWorkSheetValues As ExcelWorksheet = ExcelFile.Workbook.Worksheets(WorkbookName)
+        Dim tExcelWorkSheetValues As ExcelWorksheet = ExcelFile.Workbook.Worksheets(WorksheetName)
         If IsNothing(tExcelWorkSheetValues) = False Then
             Dim tLastLine As Integer = tExcelWorkSheetValues.Dimension.End.Row
             ' Every used row from 1 is scanned. Any row with a non-blank name in FirstColumn is
@@ -582,9 +582,9 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
             End If
         Else
             If LanguageCodeShort.ToUpper.StartsWith("DE") = True Then
-                TORTERIOMessaging.MessageAdd2("Datenblatt '" & WorkbookName & "' nicht gefunden.")
+                TORTERIOMessaging.MessageAdd2("Datenblatt '" & WorksheetName & "' nicht gefunden.")
             Else
-                TORTERIOMessaging.MessageAdd2("Sheet '" & WorkbookName & "' not found.")
+                TORTERIOMessaging.MessageAdd2("Sheet '" & WorksheetName & "' not found.")
             End If
             ' A missing sheet returns Nothing rather than an empty list.
             tList_SampPoints = Nothing
@@ -599,11 +599,11 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
     ''' When Filter is True, the layer description must also pass ColumnFilter. A read error in one
     ''' column is reported, and the scan goes on.
     ''' </summary>
-    Private Function getColumnNumbers(ByVal ExcelFile As ExcelPackage, ByVal WorkBookName As String,
+    Private Function getColumnNumbers(ByVal ExcelFile As ExcelPackage, ByVal WorkSheetName As String,
                                       ByVal RowNumber As Integer, ByVal ColumnHeader As String,
                                       ByVal Filter As Boolean, Optional ByVal ColumnFilter As String = "*") As List(Of Integer)
         Dim tList_ColNum As New List(Of Integer)
-        Dim tExcelWorkSheetValues As ExcelWorksheet = ExcelFile.Workbook.Worksheets(WorkBookName)
+        Dim tExcelWorkSheetValues As ExcelWorksheet = ExcelFile.Workbook.Worksheets(WorkSheetName)
         If IsNothing(tExcelWorkSheetValues) = False Then
             Dim tLastColumn As Integer = tExcelWorkSheetValues.Dimension.End.Column
             For tColNum As Integer = 1 To tLastColumn
@@ -668,7 +668,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
         ' Only rows added during this call count for the return value; earlier entries in the
         ' shared list are ignored. The same list is passed on to the lower-edge pass, so a row can
         ' be listed more than once in the final message.
-        Dim tErrorRowsAmout As Integer = ErrorRows.Count
+        Dim tErrorRowsAmount As Integer = ErrorRows.Count
         If IsNothing(tExcelWorkSheetValues) = False Then
             For Each tSamplePoint As ExcelSchichtTestPunkt In tSamplePoints
                 Try
@@ -686,7 +686,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
                 End Try
             Next
         End If
-        Return (ErrorRows.Count = tErrorRowsAmout)
+        Return (ErrorRows.Count = tErrorRowsAmount)
     End Function
 
     ''' <summary>
@@ -703,7 +703,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
 
         ' ErrorRows is counted before anything is added, so the return value is True only if this
         ' call added no rows.
-        Dim tErrorRowsAmout As Integer = ErrorRows.Count
+        Dim tErrorRowsAmount As Integer = ErrorRows.Count
 
         ' The description is read from the layer header row, in the lower-edge column or else in
         ' the column to its left, as the filter does. If both cells are empty, the whole column is
@@ -775,7 +775,7 @@ Public Class AcScriptObjects__Civil_Geologie_SchichtUnterkanten
                 End If
             End If
         End If
-        Return (ErrorRows.Count = tErrorRowsAmout)
+        Return (ErrorRows.Count = tErrorRowsAmount)
     End Function
 
     ''' <summary>
