@@ -227,9 +227,9 @@ Public Class AcScriptObjects__Civil_IsybauSchaden
     Friend Function readFile() As Boolean
         Using mreader As TextReader = New StreamReader(pFileName)
 
-        Dim x As XmlSerializer
-        x = New XmlSerializer(GetType(ISYBAU_02.Identifikation))
-        Dim myObject As ISYBAU_02.Identifikation = x.Deserialize(mreader)
+        Dim mSerializer As XmlSerializer
+        mSerializer = New XmlSerializer(GetType(ISYBAU_02.Identifikation))
+        Dim mIdentifikation As ISYBAU_02.Identifikation = mSerializer.Deserialize(mreader)
         End Using
 
     End Function
