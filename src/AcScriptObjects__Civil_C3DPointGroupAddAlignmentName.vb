@@ -237,7 +237,7 @@ Public Class AcScriptObjects__Civil_C3DPointGroupAddAlignmentName
                         Dim tDocLock As DocumentLock = Nothing
                         Try
                               'Projektionsebene definieren
-                              Dim tProjectionPlane As New Plane(New Point3d(0, 0, 0), New Autodesk.AutoCAD.Geometry.Vector3d(0, 0, 1))
+                              Dim tProjectionPlane As New Plane(Point3d.Origin, Vector3d.ZAxis)
 
                               'im Document sperren
                               tDocLock = AcadDoc.LockDocument
@@ -251,10 +251,10 @@ Public Class AcScriptObjects__Civil_C3DPointGroupAddAlignmentName
                                     ' Invalid or erased ids are skipped instead of being opened.
                                     If ObjId.IsValid = True AndAlso
                                           ObjId.IsErased = False Then
-                                          Dim tmpLineArc As Curve = TryCast(tTransAct.GetObject(ObjId, OpenMode.ForRead), Curve)
-                                          If tmpLineArc IsNot Nothing AndAlso
-                                                tmpLineArc.EndParam > 0 Then
-                                                DBO_Alignments.Add(tmpLineArc)
+                                          Dim tmpAlignmentCurve As Curve = TryCast(tTransAct.GetObject(ObjId, OpenMode.ForRead), Curve)
+                                          If tmpAlignmentCurve IsNot Nothing AndAlso
+                                                tmpAlignmentCurve.EndParam > 0 Then
+                                                DBO_Alignments.Add(tmpAlignmentCurve)
                                           End If
                                     End If
                               Next
@@ -286,14 +286,14 @@ Public Class AcScriptObjects__Civil_C3DPointGroupAddAlignmentName
                                     'get closest alignment for point
                                     Dim dMin As Double = Double.MaxValue
                                     Dim minAlignment As Alignment = Nothing
-                                    For Each TBlockObj As Alignment In DBO_Alignments
+                                    For Each tmpAlignment As Alignment In DBO_Alignments
                                           'get distance to alignment
-                                          Dim pntoffset As Point3d = New Point3d(C3Dpnt.Location.X, C3Dpnt.Location.Y, 0)
+                                          Dim pnt2D As Point3d = New Point3d(C3Dpnt.Location.X, C3Dpnt.Location.Y, 0)
                                           ' With extend set to False, the distance is to the
                                           ' alignment itself, not to its extension past the start
                                           ' or end. A point beyond an alignment's end is measured
                                           ' to the end point.
-                                          Dim tDist As Double = CType(TBlockObj, Curve).GetClosestPointTo(pntoffset, False).DistanceTo(pntoffset)
+                                          Dim tDist As Double = CType(tmpAlignment, Curve).GetClosestPointTo(pnt2D, False).DistanceTo(pnt2D)
                                           ' The strict less-than means that when two alignments
                                           ' are equally close, the first one in the selection
                                           ' keeps the point.
@@ -301,7 +301,7 @@ Public Class AcScriptObjects__Civil_C3DPointGroupAddAlignmentName
                                                 tDist < dMin Then
                                                 'found closer alignmnt
                                                 dMin = tDist
-                                                minAlignment = TBlockObj
+                                                minAlignment = tmpAlignment
                                           End If
                                     Next
                                     ' A point with no alignment in range keeps minAlignment as
@@ -358,12 +358,12 @@ Public Class AcScriptObjects__Civil_C3DPointGroupAddAlignmentName
                               Next
 
                               'Add point group(s)
-                              For Each tLayerName As KeyValuePair(Of String, List(Of String)) In tmpDic
-                                    Dim tNewRawDesc As String = tLayerName.Key
+                              For Each tGroupEntry As KeyValuePair(Of String, List(Of String)) In tmpDic
+                                    Dim tNewRawDesc As String = tGroupEntry.Key
                                     ' The point numbers are passed as one comma-separated list per
                                     ' group name.
                                     C3DTools.createC3DPointGroup_AddPointNumbers(tTransAct, Autodesk.Civil.ApplicationServices.CivilApplication.ActiveDocument,
-                                                      tNewRawDesc, Join(tLayerName.Value.ToArray, ","))
+                                                      tNewRawDesc, Join(tGroupEntry.Value.ToArray, ","))
                               Next
 
                               ' The group changes are committed first. A fresh transaction is then
@@ -379,10 +379,10 @@ Public Class AcScriptObjects__Civil_C3DPointGroupAddAlignmentName
                                     Dim CivilDoc As Autodesk.Civil.ApplicationServices.CivilDocument = Autodesk.Civil.ApplicationServices.CivilApplication.ActiveDocument
                                     ' Every point group in the drawing is updated, not only those
                                     ' created or extended above.
-                                    For Each PntGrpl As ObjectId In CivilDoc.PointGroups
-                                          If PntGrpl.IsValid = True AndAlso
-                                                PntGrpl.IsErased = False Then
-                                                Dim TmpPntGrp As PointGroup = CType(tTransAct.GetObject(PntGrpl, OpenMode.ForWrite), PointGroup)
+                                    For Each PntGrpId As ObjectId In CivilDoc.PointGroups
+                                          If PntGrpId.IsValid = True AndAlso
+                                                PntGrpId.IsErased = False Then
+                                                Dim TmpPntGrp As PointGroup = CType(tTransAct.GetObject(PntGrpId, OpenMode.ForWrite), PointGroup)
                                                 TmpPntGrp.Update()
                                           End If
                                     Next

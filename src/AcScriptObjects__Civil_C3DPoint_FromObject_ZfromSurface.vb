@@ -239,7 +239,7 @@ Public Class AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface
                     acadTrans = AcadDoc.Database.TransactionManager.StartTransaction()
 
                     'Civil3D doc?
-                    Dim cad = Civil.ApplicationServices.CivilApplication.ActiveDocument
+                    Dim civDoc = Civil.ApplicationServices.CivilApplication.ActiveDocument
 
                     Dim cObjType As String = ""
 
@@ -301,7 +301,7 @@ Public Class AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface
                     If fRet Then
 
                         Dim cSurfaceName As String = pSurfaceName.Trim
-                        Dim oSurfaceIds As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection = cad.GetSurfaceIds
+                        Dim oSurfaceIds As Autodesk.AutoCAD.DatabaseServices.ObjectIdCollection = civDoc.GetSurfaceIds
                         'get surface object
                         If oSurfaceIds IsNot Nothing AndAlso oSurfaceIds.Count > 0 Then
                             For Each oId As Autodesk.AutoCAD.DatabaseServices.ObjectId In oSurfaceIds
@@ -352,18 +352,18 @@ Public Class AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface
 
                         ' The same value is passed as both the group name and the point name
                         ' prefix the group collects by.
-                        Dim oId_Pgroup = C3DTools.createC3DPointGroup_byPointNamePrefix(acadTrans, cad, pPointGroupName, pPointGroupName)
+                        Dim oId_Pgroup = C3DTools.createC3DPointGroup_byPointNamePrefix(acadTrans, civDoc, pPointGroupName, pPointGroupName)
 
                         If oId_Pgroup.IsValid Then
 
                             civPGR = acadTrans.GetObject(oId_Pgroup, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
 
                             'Determine the highest Pointname of the pointgroup
-                            For Each lUint As UInteger In civPGR.GetPointNumbers()
+                            For Each lPointNumber As UInteger In civPGR.GetPointNumbers()
 
                                 ' GetPointNumbers yields point numbers, which must be resolved
                                 ' to point ids before the names can be read.
-                                Dim oIdPoint As Autodesk.AutoCAD.DatabaseServices.ObjectId = cad.CogoPoints.GetPointByPointNumber(lUint)
+                                Dim oIdPoint As Autodesk.AutoCAD.DatabaseServices.ObjectId = civDoc.CogoPoints.GetPointByPointNumber(lPointNumber)
 
                                 Dim pCP As Autodesk.Civil.DatabaseServices.CogoPoint = acadTrans.GetObject(oIdPoint, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
                                 ' Point names are compared as strings, not numerically. The
@@ -404,15 +404,15 @@ Public Class AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface
                                             ' The selection was filtered by object type, so
                                             ' these ids are expected to be multileaders. A
                                             ' failed cast is caught per leader.
-                                            Dim oidMLEADER As Autodesk.AutoCAD.DatabaseServices.MLeader = acadTrans.GetObject(oId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
+                                            Dim oMLeader As Autodesk.AutoCAD.DatabaseServices.MLeader = acadTrans.GetObject(oId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
 
                                             Dim pnt As Autodesk.AutoCAD.Geometry.Point3d = Nothing
                                             Dim dElev As Double
                                             Try
-                                                pnt = oidMLEADER.GetFirstVertex(0)
+                                                pnt = oMLeader.GetFirstVertex(0)
                                             Catch ex As Exception
                                                 Dim tmpPoints As New Autodesk.AutoCAD.Geometry.Point3dCollection
-                                                oidMLEADER.GetStretchPoints(tmpPoints)
+                                                oMLeader.GetStretchPoints(tmpPoints)
                                                 pnt = tmpPoints(tmpPoints.Count - 1)
                                             End Try
 
@@ -437,7 +437,7 @@ Public Class AcScriptObjects__Civil_C3DPoint_FromObject_ZfromSurface
                                                 Dim ptAtLocation As Autodesk.AutoCAD.Geometry.Point3d = New Autodesk.AutoCAD.Geometry.Point3d(pnt.X, pnt.Y, dElev)
                                                 ' Each new point goes on the leader's layer and
                                                 ' takes the leader's MText text as its description.
-                                                C3DTools.createC3DPoint(acadTrans, cad, ptAtLocation, oidMLEADER.LayerId, cPName, oidMLEADER.MText.Text)
+                                                C3DTools.createC3DPoint(acadTrans, civDoc, ptAtLocation, oMLeader.LayerId, cPName, oMLeader.MText.Text)
                                             End If
 
                                         Catch ex As Exception

@@ -302,21 +302,21 @@ Public Class AcScriptObjects__Civil_ProjectObjectsToProfileView : Inherits CBoxB
                         Select Case pSelectObjectType
                             Case "C3D-Point"
                                 Dim CivilDoc As Autodesk.Civil.ApplicationServices.CivilDocument = Autodesk.Civil.ApplicationServices.CivilApplication.ActiveDocument
-                                Dim CogoPntCollect As PointGroupCollection = CivilDoc.PointGroups
+                                Dim PntGroupCollect As PointGroupCollection = CivilDoc.PointGroups
                                 ' Both style lookups use the fixed name "Standard". Any exception
                                 ' here ends in the catch below, and the transaction is disposed
                                 ' uncommitted.
                                 Dim ProfileStyleId As ObjectId = CivilDoc.Styles.ProfileStyles.Item("Standard")
-                                Dim MarkerStyleId As ObjectId = CivilDoc.Styles.LabelSetStyles.ProfileLabelSetStyles.Item("Standard")
+                                Dim LabelSetStyleId As ObjectId = CivilDoc.Styles.LabelSetStyles.ProfileLabelSetStyles.Item("Standard")
                                 ' The layout profile is named after the point group and created
                                 ' before the group is checked. It only persists if the transaction
                                 ' below is committed, so a missing or empty group leaves no
                                 ' profile behind.
-                                Dim NewProfileID As ObjectId = Autodesk.Civil.DatabaseServices.Profile.CreateByLayout(pSelectPointgroupName, AlignmentAct.ObjectId, AcadDoc.Database.Clayer, ProfileStyleId, MarkerStyleId)
+                                Dim NewProfileID As ObjectId = Autodesk.Civil.DatabaseServices.Profile.CreateByLayout(pSelectPointgroupName, AlignmentAct.ObjectId, AcadDoc.Database.Clayer, ProfileStyleId, LabelSetStyleId)
                                 Dim Profile As Autodesk.Civil.DatabaseServices.Profile = TrAct.GetObject(NewProfileID, OpenMode.ForWrite)
 
-                                If Not CogoPntCollect Is Nothing AndAlso CogoPntCollect.Contains(pSelectPointgroupName) Then
-                                    Dim CogoPntGroup As PointGroup = TrAct.GetObject(CogoPntCollect(pSelectPointgroupName), OpenMode.ForWrite)
+                                If Not PntGroupCollect Is Nothing AndAlso PntGroupCollect.Contains(pSelectPointgroupName) Then
+                                    Dim CogoPntGroup As PointGroup = TrAct.GetObject(PntGroupCollect(pSelectPointgroupName), OpenMode.ForWrite)
                                     ' The group is opened for write and refreshed so that
                                     ' GetPointNumbers reflects its current members.
                                     CogoPntGroup.Update()
@@ -324,15 +324,15 @@ Public Class AcScriptObjects__Civil_ProjectObjectsToProfileView : Inherits CBoxB
                                     ' An empty group is reported and turns ResOK False, which also
                                     ' drops the newly created profile.
                                     If CogoPntGroup.PointsCount > 0 Then
-                                        Dim NewPntNumbers As UInt32() = CogoPntGroup.GetPointNumbers
+                                        Dim PntNumbers As UInt32() = CogoPntGroup.GetPointNumbers
 
-                                        For Each PntNumber As UInt32 In NewPntNumbers
-                                            Dim NewC3DPnt As CogoPoint = TrAct.GetObject(CivilDoc.CogoPoints.GetPointByPointNumber(PntNumber), OpenMode.ForRead)
-                                            If Not NewC3DPnt Is Nothing Then
+                                        For Each PntNumber As UInt32 In PntNumbers
+                                            Dim GroupC3DPnt As CogoPoint = TrAct.GetObject(CivilDoc.CogoPoints.GetPointByPointNumber(PntNumber), OpenMode.ForRead)
+                                            If Not GroupC3DPnt Is Nothing Then
                                                 ' The result is ignored, so points that are too far
                                                 ' away or cannot be placed are skipped silently
                                                 ' without affecting ResOK.
-                                                addPntToProfileView(TrAct, NewC3DPnt, AlignmentAct, Profile, ProfileView, ModSp)
+                                                addPntToProfileView(TrAct, GroupC3DPnt, AlignmentAct, Profile, ProfileView, ModSp)
                                             End If
                                         Next
 
@@ -426,15 +426,14 @@ Public Class AcScriptObjects__Civil_ProjectObjectsToProfileView : Inherits CBoxB
                     'Ziel-Koordinaten im Höhenplan ermitteln.
                     Try
                         ' A False result leaves the point out entirely, with no block and no PVI.
-                        Dim Test As Boolean = ProfileView.FindXYAtStationAndElevation(AlignmentStation, C3DPntElev, newPntX, newPntY)
-                        If Test Then
+                        If ProfileView.FindXYAtStationAndElevation(AlignmentStation, C3DPntElev, newPntX, newPntY) Then
                             Dim PntInsert As New Point3d(newPntX, newPntY, 0)
-                            Dim Scalenheit As New Scale3d(1, 1, 1)
-                            Dim Winkelheit As Double = 0
+                            Dim InsScale As New Scale3d(1, 1, 1)
+                            Dim InsRotation As Double = 0
 
                             ' The block goes into model space on the current layer, unscaled and
                             ' unrotated, at the view coordinates found above.
-                            Dim BlockRefID As ObjectId = BlockRefInsert(TrAct, ModSp, pBlockName, PntInsert, ModSp.Database.Clayer, Scalenheit, Winkelheit, True, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WarnungEinfach)
+                            Dim BlockRefID As ObjectId = BlockRefInsert(TrAct, ModSp, pBlockName, PntInsert, ModSp.Database.Clayer, InsScale, InsRotation, True, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.WarnungEinfach)
                             If BlockRefID.IsValid Then
                                 Dim BlockRef As BlockReference = TrAct.GetObject(BlockRefID, OpenMode.ForRead)
                                 ' Any exception from here on is swallowed by the catch below, so a
@@ -499,15 +498,11 @@ Public Class AcScriptObjects__Civil_ProjectObjectsToProfileView : Inherits CBoxB
         End Sub
 
         Friend Shared Function getDescriptionFromLayername(ByVal Layername As String) As String
-            Dim ResStr As String = Layername
-
-            Return ResStr
+            Return Layername
         End Function
 
         Private Function getPointGroupNameFromLayerName(ByVal Layername As String) As String
-            Dim ResStr As String = Layername
-
-            Return ResStr
+            Return Layername
         End Function
 
     End Class
